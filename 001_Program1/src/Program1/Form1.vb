@@ -780,6 +780,8 @@ Public Class Form1
     Private Sub screen_disappear()
         ' TextBox8, Label14, Label17 and ListBox1 are left as they are, so the feedback, task
         ' line, clock and score stay visible.
+        ' The hidden program's countdown stops, so a lost attempt is not counted again at 0:00.
+        Timer1.Enabled = False
         TextBox1.Visible = False
         TextBox2.Visible = False
         TextBox3.Visible = False
