@@ -48,10 +48,17 @@ namespace StudentAnketa
   [SourceMarker]
   public partial class StudentAnketa
   {
+    public static StudentList students;
     public static int CurrentIndex;
     public static bool IsInitialized;
     public static void Reserve()
     {
+    }
+    public static void Main()
+    {
+      InitializeConsole();
+      EnsureStudents();
+      RunSurvey();
     }
     public static void RunSurvey(){
       int n;
@@ -134,6 +141,7 @@ namespace StudentAnketa
   
   public sealed partial class StudentList: IEnumerable, IEnumerable<anketa>
   {
+    public anketa[] NullBasedArray;
     public StudentList()
     {
       // Size 3 is fixed here and hard-coded in Clone and the operators, so it must match n in
