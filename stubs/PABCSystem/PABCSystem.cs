@@ -39,10 +39,14 @@ namespace PABCSystem
     static string line;
     static int pos;
 
-    /// <summary>Hands reading to another source, such as a window; null gives it back to the console.</summary>
+    /// <summary>
+    /// Hands reading to another source, such as a window; null gives it back to the console.
+    /// What is left of the line being read is dropped.
+    /// </summary>
     internal static void SetInput(TextReader reader)
     {
       input = reader;
+      line = null;
     }
 
     /// <summary>The current reader; a line begun on another reader is dropped.</summary>

@@ -97,7 +97,8 @@ namespace Program1
 
       //Prepare and launch the program
       String uri = Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase);
-      uri = uri.Substring(6);
+      // "file:\C:\dir" on Windows, "file:/dir" on Mono: the path starts after "file:\" or "file:".
+      uri = uri.Substring(uri.StartsWith("file:\\") ? 6 : 5);
       Process proc = new Process();
       proc.StartInfo.FileName = Application.StartupPath + @"\lepage.exe";
       proc.StartInfo.WorkingDirectory = uri;
@@ -291,7 +292,7 @@ namespace Program1
     private void button1_Click(object sender, System.EventArgs e)
     {
       String      uri              = Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase);
-      uri                          = uri.Substring(6);
+      uri                          = uri.Substring(uri.StartsWith("file:\\") ? 6 : 5);
       String      input            = "";
       String[]    fileLinesToInput = new string[6];
       String[]    fileLines        = new string[6];
@@ -434,7 +435,8 @@ namespace Program1
     }
     
     /// <summary>
-    /// Tries the current culture first, then retries with dots and commas swapped. Returns 0 if
+    /// Tries the current culture first, with no group separators (so "0,5" is never read as 5),
+    /// then retries with dots and commas swapped. Returns 0 if
     /// both fail, which callers reject through their 0.0001 lower bound.
     /// </summary>
     public float changeToFloat(string s)
@@ -444,7 +446,7 @@ namespace Program1
       s = s.Trim();
       try
       {
-        f = float.Parse(s);
+        f = float.Parse(s, System.Globalization.NumberStyles.Float);
         return(f);
       }
       catch

@@ -8,6 +8,7 @@ namespace Program1
 {
     public sealed partial class OneBasedIntArray : IEnumerable, IEnumerable<int>
     {
+        public int[] NullBasedArray;
         public OneBasedIntArray()
         {
             NullBasedArray = new int[10];

@@ -125,8 +125,9 @@ namespace Program1
         int i=a.IndexOf(c, h + b.Length);
         if (i == -1) break;
         a = a.Substring(0, h + b.Length) + d[f] + a.Substring(i);
+        // The search goes on after the end marker, which has moved with the new text.
+        g = h + b.Length + d[f].Length + c.Length;
         f++;
-        g = i + c.Length;
       }
 
       e = a;
