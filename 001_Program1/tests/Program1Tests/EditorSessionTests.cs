@@ -58,11 +58,18 @@ public class EditorSession : IDisposable
 
   static TextBox InputBox(Form f) => f.Controls.OfType<Panel>().Single().Controls.OfType<TextBox>().Single();
 
-  /// <summary>Waits for the input box, types the line and presses Enter.</summary>
-  public void Type(string line)
+  /// <summary>Waits until the editor shows its input box, waiting for a line.</summary>
+  static Form WaitForPrompt()
   {
     Form f = WaitFor(() => Form);
     WaitFor(() => (bool)f.Invoke((Func<bool>)(() => InputBox(f).Parent.Visible)));
+    return f;
+  }
+
+  /// <summary>Waits for the input box, types the line and presses Enter.</summary>
+  public void Type(string line)
+  {
+    Form f = WaitForPrompt();
     f.Invoke((Action)(() =>
     {
       InputBox(f).Text = line;
@@ -85,8 +92,7 @@ public class EditorSession : IDisposable
   {
     // Leaves the editor waiting in the sprite manager, where it touches nothing.
     Window.OnKeyDown(77);
-    Form f = WaitFor(() => Form);
-    WaitFor(() => (bool)f.Invoke((Func<bool>)(() => InputBox(f).Parent.Visible)));
+    WaitForPrompt();
   }
 }
 
