@@ -39,15 +39,7 @@ public class EditorSession : IDisposable
     var clock = Stopwatch.StartNew();
     while (true)
     {
-      T value = default(T);
-      try
-      {
-        value = probe();
-      }
-      catch (IOException)
-      {
-        // A file the editor is still writing.
-      }
+      T value = probe();
       if (!EqualityComparer<T>.Default.Equals(value, default(T))) return value;
       if (clock.Elapsed > TimeSpan.FromSeconds(20)) throw new TimeoutException("The editor did not get there");
       Thread.Sleep(20);
@@ -58,8 +50,8 @@ public class EditorSession : IDisposable
 
   static TextBox InputBox(Form f) => f.Controls.OfType<Panel>().Single().Controls.OfType<TextBox>().Single();
 
-  /// <summary>Waits until the editor shows its input box, waiting for a line.</summary>
-  static Form WaitForPrompt()
+  /// <summary>Waits until the editor shows its input box, waiting for a line: what the last line asked for is done.</summary>
+  public static Form WaitForPrompt()
   {
     Form f = WaitFor(() => Form);
     WaitFor(() => (bool)f.Invoke((Func<bool>)(() => InputBox(f).Parent.Visible)));
@@ -107,13 +99,17 @@ public class EditorSessionTests : IClassFixture<EditorSession>
   [Fact]
   public void M01_MapManagerExportsDeletesAndImports()
   {
+    // Files are read only once the editor asks again: a read while it copies makes its copy fail.
     editor.Type("export lib1");
-    EditorSession.WaitFor(() => File.Exists(Path.Combine(Dir, "lib1", "tiles.png")));
+    EditorSession.WaitForPrompt();
+    Assert.True(File.Exists(Path.Combine(Dir, "lib1", "tiles.png")));
     Assert.Equal(File.ReadAllText(Path.Combine(Dir, "map.tmx")), File.ReadAllText(Path.Combine(Dir, "lib1", "map.tmx")));
     editor.Type("delete lib1");
-    EditorSession.WaitFor(() => !Directory.Exists(Path.Combine(Dir, "lib1")));
+    EditorSession.WaitForPrompt();
+    Assert.False(Directory.Exists(Path.Combine(Dir, "lib1")));
     editor.Type("import lib2");
-    EditorSession.WaitFor(() => File.ReadAllText(Path.Combine(Dir, "map.tmx")).Contains("Gate"));
+    EditorSession.WaitForPrompt();
+    Assert.Contains("Gate", File.ReadAllText(Path.Combine(Dir, "map.tmx")));
   }
 
   [Fact]
