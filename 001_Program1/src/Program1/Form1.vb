@@ -47,8 +47,6 @@ Public Class Form1
             If attempts < 5 Then
                 Button1.Visible = True
                 Button1.Text = "Next Program"
-            Else
-                display_fnl_score()
             End If
 
             ' Button2 switches role: from here on a click quits instead of confirming.
@@ -289,6 +287,11 @@ Public Class Form1
                         TextBox8.Text = "INCORRECT. " & attempts & " out of " & attemptsMax & " attempts over. "
                     End If
             End Select
+
+            ' The final score is listed once this last attempt is graded, so it counts.
+            If attempts >= 5 Then
+                display_fnl_score()
+            End If
         End If
     End Sub
 

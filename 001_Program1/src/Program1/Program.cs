@@ -943,8 +943,10 @@ namespace Program1
 
       // Only the text inside each layer's data element is replaced; the rest of the map text is
       // kept.
-      c[0] = rbetw1(c[0], "<data encoding=\"base64\" compression=\"gzip\">", "</data>", new string[]{encodelayout1(lay_bg1)});
-      c[1] = rbetw1(c[1], "<data encoding=\"base64\" compression=\"gzip\">", "</data>", new string[]{encodelayout1(lay_fg1)});
+      // As in the loader, the layers may come in either order: tilebg is found by its name.
+      int k=c[0].IndexOf("name=\"tilebg\"") == -1 ? 1 : 0;
+      c[k] = rbetw1(c[k], "<data encoding=\"base64\" compression=\"gzip\">", "</data>", new string[]{encodelayout1(lay_bg1)});
+      c[1 - k] = rbetw1(c[1 - k], "<data encoding=\"base64\" compression=\"gzip\">", "</data>", new string[]{encodelayout1(lay_fg1)});
       b = rbetw1(b, "<layer", "</layer>", c);
       int d=1;
       string e="\n";
@@ -1278,23 +1280,26 @@ namespace Program1
           SetBrushColor(ARGB(200, 0, 0, 0));
           Rectangle(0, 0, 900, 600);
           SetBrushColor(System.Drawing.Color.Black);
-          // Any read error drops the rest of the resize.
+          // Any read error drops the rest of the resize. The map size is only set once both layers
+          // are resized, so a dropped resize leaves it as it was.
           try
           {
             TextOut(10, 10, "Enter new map WIDTH: (now is " + map_width1 + ")          ");
             Redraw();
-            map_width1 = PABCSystem.PABCSystem.ReadInteger();
+            int width=PABCSystem.PABCSystem.ReadInteger();
             TextOut(10, 10, "Enter new map HEIGHT: (now is " + map_height1 + ")          ");
             Redraw();
-            map_height1 = PABCSystem.PABCSystem.ReadInteger();
+            int height=PABCSystem.PABCSystem.ReadInteger();
             TextOut(10, 10, "Enter resize mode:                    \nThere is 3 align modes (1 - start, 2 - center, 3 - end)\nfirst enter alignment on X and then on Y\nfor example, to align X and Y to the center, enter 22");
             Redraw();
             int mode=PABCSystem.PABCSystem.ReadInteger();
             SetConsoleIO();
             // Both layers use the same mode, and each call also moves colliders and objects by
             // half the shift.
-            lay_bg1 = resize_matrix1(lay_bg1, map_width1, map_height1, mode);
-            lay_fg1 = resize_matrix1(lay_fg1, map_width1, map_height1, mode);
+            lay_bg1 = resize_matrix1(lay_bg1, width, height, mode);
+            lay_fg1 = resize_matrix1(lay_fg1, width, height, mode);
+            map_width1 = width;
+            map_height1 = height;
           }
           catch(Exception)
           {}

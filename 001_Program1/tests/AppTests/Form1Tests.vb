@@ -109,6 +109,15 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub V6_ACorrectFifthAttemptCountsInTheFinalScore()
+        Dim f = Enter(8)
+        SetField(f, "attempts", 4.0)
+        Assert.Equal("CORRECT. ", Confirm(f, "TextBox1", "1"))
+        Assert.Equal("Number Correct:       1", f.ListBox1.Items(1))
+        Assert.Equal("FINAL SCORE:     20/100", f.ListBox1.Items(3))
+    End Sub
+
+    <Fact>
     Public Sub V6_QuitNowShowsTheScoreThenEndsTheProgram()
         Dim psi As New ProcessStartInfo(Process.GetCurrentProcess().MainModule.FileName,
             """" & New Uri(GetType(QuitProbe).Assembly.CodeBase).LocalPath & """ quit") With {

@@ -213,6 +213,22 @@ public class EditorFunctionTests
     Assert.Equal(Program.clsn1, Program.getcolls1(Program.betw1(map, "<objectgroup name=\"collision\">", "</objectgroup>")[0]));
   }
 
+  [Fact]
+  public void SaveWritesEachLayerUnderItsOwnName()
+  {
+    string path = Path.Combine(MapData.Folder(), "saved.tmx");
+    Fresh(8, 6, 4);
+    string[] layers = Program.betw1(MapData.Tmx("Tower"), "<layer", "</layer>");
+    Program.map1 = Program.rbetw1(MapData.Tmx("Tower"), "<layer", "</layer>", new[] { layers[1], layers[0] });
+    Program.lay_bg1 = MapData.Layer(1);
+    Program.lay_fg1 = MapData.Layer(2);
+    Program.save_to_file1(path);
+    string[] saved = Program.betw1(File.ReadAllText(path), "<layer", "</layer>");
+    Assert.Contains("name=\"tile\"", saved[0]);
+    Assert.Equal(MapData.Layer(2), Program.decodelayout1(Program.betw1(saved[0], "gzip\">", "</data>")[0], 6));
+    Assert.Equal(MapData.Layer(1), Program.decodelayout1(Program.betw1(saved[1], "gzip\">", "</data>")[0], 6));
+  }
+
   [Theory]
   [InlineData(11, 0, 0)]
   [InlineData(22, 2, 1)]

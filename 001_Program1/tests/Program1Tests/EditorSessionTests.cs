@@ -184,6 +184,17 @@ public class EditorSessionTests : IClassFixture<EditorSession>
   }
 
   [Fact]
+  public void M08_ResizeWithAWrongNumberLeavesTheMapAsItWas()
+  {
+    Window.OnKeyDown(82);
+    editor.Type("30");
+    editor.Type("abc");
+    EditorSession.WaitFor(() => !Program.keys1[82]);
+    Window.OnKeyUp(82);
+    Assert.Equal(new[] { 10, 8, 10 }, new[] { Program.map_width1, Program.map_height1, Program.lay_fg1.GetLength(1) });
+  }
+
+  [Fact]
   public void M09_SpriteManagerInsertsFindsAndRemovesFrames()
   {
     Window.OnKeyDown(77);
