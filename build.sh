@@ -7,7 +7,9 @@ cd "$(dirname "$0")"
 if [ "${1:-}" != run-tests ]; then
   dotnet build all.slnx -c Release -nologo -v q
   [ "${1:-}" = test ] || exit 0
-  exec xvfb-run -a -s "-screen 0 1280x1024x24" "$0" run-tests
+  # -noreset: the X server would otherwise reset whenever its last client leaves, and a program
+  # started in that moment cannot open the display.
+  exec xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" "$0" run-tests
 fi
 export MONO_IOMAP=all
 status=0

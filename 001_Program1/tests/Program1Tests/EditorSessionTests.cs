@@ -153,15 +153,17 @@ public class EditorSessionTests : IClassFixture<EditorSession>
     editor.Type("delprop 0");
     editor.Type("light");
     editor.Type("totop");
+    // A click on empty space adds an object. It is made while the editor waits for a line, as
+    // one made while a frame draws the objects would change their list under draw_objs1.
+    EditorSession.WaitForPrompt();
+    editor.Click(5, 5);
     editor.Type("exit");
     EditorSession.WaitFor(() => Program.inspector_id1 == -1);
     gobj1 gate = Program.gobjs1[0];
     Assert.Equal(("Gate7", 44.25, 30.0), (gate.name1, gate.x1, gate.y1));
     Assert.Equal(new[] { new KeyValuePair<string, string>("weapon", "m16") }, gate.props1);
     Assert.False(Program.backday1);
-    Assert.Equal("sp_p_00", Program.gobjs1[1].name1);
-    editor.Click(5, 5);
-    EditorSession.WaitFor(() => Program.gobjs1.Count == 3);
+    Assert.Equal(new[] { "sp_p_00", "Empty" }, Program.gobjs1.Skip(1).Select(o => o.name1));
     editor.Click(5, 5);
     editor.Type("delete");
     EditorSession.WaitFor(() => Program.gobjs1.Count == 2);
