@@ -99,13 +99,13 @@ Public Class Form1
                         response = buff.IndexOf("<")
                         numAction = buff.Substring(response + 1, buff.Length - response - 1)
 
-                        ' Any strict bound above 4096 and below 8192 is also accepted, because i
+                        ' Any strict bound above 4096 and up to 8192 is also accepted, because i
                         ' doubles from 4096 straight to 8192; "<5000" adds 4096 and then stops.
                         ' The "<" must be the first character. With no "<", IndexOf gives -1 and
                         ' the prefix test compares "" with "<" and fails. Val reads only leading
                         ' digits, so "<=5000" leaves numAction "=5000", which reads as 0 and is
                         ' rejected.
-                        If Val(numAction) <= 8191 And Val(numAction) >= 4097 And buff.Substring(0, response + 1) = "<" Then
+                        If Val(numAction) <= 8192 And Val(numAction) >= 4097 And buff.Substring(0, response + 1) = "<" Then
                             numCorrect = numCorrect + 1
                             TextBox8.Text = "CORRECT. "
                             Button1.Visible = False

@@ -113,6 +113,7 @@ namespace Program1
       proc.Start();
       // Blocks the UI until the tool exits, so that lepage.lis is complete before it is read.
       proc.WaitForExit();
+      proc.Dispose();
 
       String input = allUsersAppData + @"\lepage.lis";
       fileLines    = File.ReadAllLines(input);
@@ -194,8 +195,8 @@ namespace Program1
       int     Nr;
 
       // The counter box holds the current 1-based matrix number. It is re-parsed on every click,
-      // so editing it by hand moves the starting point.
-      Nr = int.Parse(txtBoxNrOfTrs.Text);
+      // so editing it by hand moves the starting point. Text that is no number counts as 0.
+      int.TryParse(txtBoxNrOfTrs.Text, out Nr);
 
       // AccessibleDescription tags the buttons: "0" steps back and "1" steps forward.
       if (sndr.AccessibleDescription=="0")
@@ -204,6 +205,8 @@ namespace Program1
       if (sndr.AccessibleDescription=="1")
         Nr=Nr+1;
 
+      // A number typed outside 1..NumberOfTransformations goes to the nearest matrix.
+      Nr = Math.Min(Math.Max(Nr, 1), NumberOfTransformations);
       startLineNumber=LinesOfTransformations[Nr-1];
       i=startLineNumber;
       linesToDisplay = new string[7];
@@ -216,8 +219,7 @@ namespace Program1
 
       txtBoxNrOfTrs.Text = Nr.ToString();
 
-      // Each arrow is disabled at its end of the range 1..NumberOfTransformations, which keeps Nr
-      // inside the array.
+      // Each arrow is disabled at its end of the range 1..NumberOfTransformations.
       if (Nr==1)
         butNrOfTrs[0].Enabled=false;
       else
@@ -333,6 +335,7 @@ namespace Program1
       proc.StartInfo.CreateNoWindow = true; 
       proc.Start();
       proc.WaitForExit();
+      proc.Dispose();
 
       input = allUsersAppData + @"\lepage.lis";
       this.fileLines = File.ReadAllLines(input);

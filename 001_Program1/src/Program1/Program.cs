@@ -141,6 +141,8 @@ namespace Program1
       result = new Picture(w, h);
       System.Drawing.Graphics c=System.Drawing.Graphics.FromImage(result.bmp);
       c.DrawImage(b, 0, 0);
+      c.Dispose();
+      b.Dispose();
       return result;
     }
     
@@ -347,6 +349,9 @@ namespace Program1
       SetPenColor(System.Drawing.Color.Blue);
       SetPenWidth(3);
       SetBrushColor(System.Drawing.Color.Transparent);
+      // down1 changes the colliders and objects on the window's thread, so both sides lock the
+      // list while they use it.
+      lock (clsn1)
       foreach (Point[] a in clsn1)
       {
         Point[] b=new Point[((System.Array)a).Length];
@@ -434,6 +439,7 @@ namespace Program1
       SetFontColor(System.Drawing.Color.Red);
       SetPenWidth(2);
       SetPenColor(System.Drawing.Color.Red);
+      lock (gobjs1)
       foreach (gobj1 a in gobjs1)
       {
         int b=PABCSystem.PABCSystem.Round(a.x1 - off_x1 + 450);
@@ -544,13 +550,14 @@ namespace Program1
         int a=object_idx1(new Point(x + off_x1 - 450, y + off_y1 - 300));
         // A click on empty space adds an object named Empty there. A click on an object sets
         // inspector_id1, which the main loop turns into the object editor.
-        if (a == -1) gobjs1.Add(new gobj1("Empty", (double)(x + off_x1 - 450), (double)(y + off_y1 - 300))); else inspector_id1 = a;
+        if (a == -1) lock (gobjs1) gobjs1.Add(new gobj1("Empty", (double)(x + off_x1 - 450), (double)(y + off_y1 - 300))); else inspector_id1 = a;
         need_redraw1 = true;
       }
       else
       if (collision_mode1)
       {
         KeyValuePair<int, int> c=point_idx1(new Point(x + off_x1 - 450, y + off_y1 - 300));
+        lock (clsn1)
         if (b == 1)
         {
           if (c.Key == -1)
@@ -590,9 +597,10 @@ namespace Program1
         need_redraw1 = true;
       }
       else
-      if (showpalette1 & b == 1)
+      if (showpalette1 & b == 1 & inrange1(off_x1 + x - 450, 0, map_width1 * tile_size1 - 1) & inrange1(off_y1 + y - 300, 0, map_height1 * tile_size1 - 1))
       {
-        // A click outside the open palette picks the tile under the cursor from the current layer.
+        // A click outside the open palette picks the tile under the cursor from the current layer,
+        // where the cursor is on the map.
         if (draw_in_bg1) draw_idx1 = lay_bg1[(off_y1 + y - 300) / tile_size1,(off_x1 + x - 450) / tile_size1]; else draw_idx1 = lay_fg1[(off_y1 + y - 300) / tile_size1,(off_x1 + x - 450) / tile_size1];
         need_redraw1 = true;
       }
@@ -616,7 +624,8 @@ namespace Program1
       {
         if (b != 1 | inspector_mode1) return;
         // Holding the left button paints draw_idx1 into the cell under the cursor: row = world y /
-        // tile size, column = world x / tile size.
+        // tile size, column = world x / tile size. Outside the map nothing is painted.
+        if (!inrange1(off_x1 + x - 450, 0, map_width1 * tile_size1 - 1) | !inrange1(off_y1 + y - 300, 0, map_height1 * tile_size1 - 1)) return;
         if (draw_in_bg1) lay_bg1[(off_y1 + y - 300) / tile_size1,(off_x1 + x - 450) / tile_size1] = (byte)draw_idx1; else lay_fg1[(off_y1 + y - 300) / tile_size1,(off_x1 + x - 450) / tile_size1] = (byte)draw_idx1;
         need_redraw1 = true;
       }
@@ -682,6 +691,7 @@ namespace Program1
       // both layers. tile_size1 / 2 is integer division.
       d *= tile_size1 / 2;
       e *= tile_size1 / 2;
+      lock (clsn1)
       foreach (Point[] pts in clsn1)
       {
         {
@@ -692,6 +702,7 @@ namespace Program1
 
       }
 
+      lock (gobjs1)
       foreach (gobj1 obj in gobjs1)
       {
         obj.x1 = obj.x1 + d;
@@ -848,6 +859,7 @@ namespace Program1
     {
       List<string> a=new List<string>();
       List<int> b=new List<int>();
+      lock (gobjs1)
       foreach (gobj1 c in gobjs1)
       {
         string d=c.name1;
@@ -950,6 +962,7 @@ namespace Program1
       b = rbetw1(b, "<layer", "</layer>", c);
       int d=1;
       string e="\n";
+      lock (gobjs1)
       foreach (gobj1 obj in gobjs1)
       {
         PABCSystem.PABCSystem.cm(ref e, obj.tostring1(d) + "\n");
@@ -960,6 +973,7 @@ namespace Program1
 
       b = rbetw1(b, "<objectgroup name=\"objects\">", "</objectgroup>", new string[]{e});
       string f="\n";
+      lock (clsn1)
       foreach (Point[] pts in clsn1)
       {
         PABCSystem.PABCSystem.cm(ref f, clsn_tostr1(d, pts) + "\n");

@@ -161,8 +161,8 @@ Public Class Form1Tests
     <InlineData(13, "TextBox3", "<= 6", False)>
     <InlineData(3, "TextBox3", "< 5000", True)>
     <InlineData(3, "TextBox3", "<4097", True)>
-    <InlineData(3, "TextBox3", "<8191", True)>
-    <InlineData(3, "TextBox3", "<8192", False)>
+    <InlineData(3, "TextBox3", "<8192", True)>
+    <InlineData(3, "TextBox3", "<8193", False)>
     <InlineData(3, "TextBox3", "<4096", False)>
     <InlineData(3, "TextBox3", "<=5000", False)>
     <InlineData(3, "TextBox3", "5000", False)>

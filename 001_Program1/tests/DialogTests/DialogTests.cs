@@ -1,6 +1,8 @@
 using System;
+using System.Globalization;
 using System.IO;
 using System.Reflection;
+using System.Threading;
 using System.Windows.Forms;
 using Program1;
 using Xunit;
@@ -43,6 +45,22 @@ public class DialogTests
     Arrow(f, 0).PerformClick();
     Assert.Equal("1", Number(f));
     Assert.Equal((false, true), (Arrow(f, 0).Enabled, Arrow(f, 1).Enabled));
+    f.Close();
+  }
+
+  [Fact]
+  public void D1_ANumberTypedInTheCounterOutsideTheMatricesGoesToTheNearestOne()
+  {
+    Form3 f = Open();
+    TextBox number = Get<TextBox>(f, "txtBoxNrOfTrs");
+    number.Text = "2";
+    Arrow(f, 1).PerformClick();
+    Assert.Equal("2", Number(f));
+    Assert.Contains("A'=    4.0500   B'=    4.0000", Shown(f));
+    number.Text = "abc";
+    Arrow(f, 0).PerformClick();
+    Assert.Equal("1", Number(f));
+    Assert.Contains("A'=    4.0000   B'=    4.0500", Shown(f));
     f.Close();
   }
 
@@ -113,6 +131,25 @@ public class DialogTests
   public void ChangeToFloatTakesADotOrACommaAndGivesZeroForNoNumber(string text, float value)
   {
     Assert.Equal(value, new Form3().changeToFloat(text));
+  }
+
+  [Fact]
+  public void D2_ADotValueIsReadInACommaCulture()
+  {
+    CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+    Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+    try
+    {
+      Form3 f = Open();
+      Get<TextBox>(f, "textBox2").Text = "0.05";
+      Run(f, "textBox2_KeyDown", new KeyEventArgs(Keys.Return));
+      Assert.Equal(5, Get<TrackBar>(f, "trackBar2").Value);
+      f.Close();
+    }
+    finally
+    {
+      Thread.CurrentThread.CurrentCulture = culture;
+    }
   }
 
   [Fact]

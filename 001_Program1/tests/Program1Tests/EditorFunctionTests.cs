@@ -81,6 +81,13 @@ public class EditorFunctionTests
     Program.showpalette1 = true;
     Program.down1(750, 550, 1);
     Assert.Equal(9, Program.draw_idx1);
+    // Past the map's right or bottom edge a drag paints nothing and a click picks nothing.
+    Program.move1(1300, 150, 1);
+    Program.move1(250, 950, 1);
+    Program.showpalette1 = true;
+    Program.down1(1300, 150, 1);
+    Assert.Equal((9, true), (Program.draw_idx1, Program.showpalette1));
+    Assert.Equal(18 + 18 + 9, Program.lay_fg1.Cast<byte>().Sum(b => b));
   }
 
   [Fact]
@@ -119,6 +126,40 @@ public class EditorFunctionTests
     Program.move1(104, 98, 0);
     Program.move1(400, 300, 0);
     Assert.Equal((154.0, 98.0), (o.x1, o.y1));
+  }
+
+  [Fact]
+  public void ClicksWhileAFrameDrawsTheCollidersAndObjectsLeaveTheFrameWhole()
+  {
+    Fresh();
+    Program.clsn1.Add(new[] { P(0, 0) });
+    Exception error = null;
+    var clock = Stopwatch.StartNew();
+    // The frames are drawn as main1 draws them, while the clicks come from another thread, as the
+    // window hands them on.
+    var frames = new Thread(() =>
+    {
+      try
+      {
+        while (clock.ElapsedMilliseconds < 1500)
+        {
+          Program.draw_colls1();
+          Program.draw_objs1();
+        }
+      }
+      catch (Exception e)
+      {
+        error = e;
+      }
+    });
+    frames.Start();
+    Program.collision_mode1 = true;
+    for (int i = 0; frames.IsAlive; i++)
+    {
+      Program.inspector_mode1 = i % 2 == 0;
+      Program.down1(i * 37 % 900, i * 53 % 600, 1);
+    }
+    Assert.Null(error);
   }
 
   [Fact]
