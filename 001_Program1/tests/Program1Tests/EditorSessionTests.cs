@@ -153,8 +153,7 @@ public class EditorSessionTests : IClassFixture<EditorSession>
     editor.Type("delprop 0");
     editor.Type("light");
     editor.Type("totop");
-    // A click on empty space adds an object. It is made while the editor waits for a line, as
-    // one made while a frame draws the objects would change their list under draw_objs1.
+    // A click on empty space adds an object, once the editor has done totop and waits again.
     EditorSession.WaitForPrompt();
     editor.Click(5, 5);
     editor.Type("exit");
