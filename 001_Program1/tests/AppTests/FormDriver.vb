@@ -10,17 +10,26 @@ Public Module FormDriver
     Public OnDialog As Action
 
     Private shown As Form1
+    Private shownFonts As List(Of System.Drawing.Font)
 
     'Opens the main form that App.exe's start, My.MyApplication, creates. That is Form1's default
-    'instance, so the one shown before is disposed to get a new one.
+    'instance, so the one shown before is disposed to get a new one. The fonts its designer gave
+    'the controls are disposed here too, and other garbage is finalized while this thread waits:
+    'libgdiplus can crash when the finalizer thread deletes a font while another thread draws text.
     Public Function OpenForm() As Form1
-        If shown IsNot Nothing Then shown.Dispose()
+        If shown IsNot Nothing Then
+            shown.Dispose()
+            shownFonts.ForEach(Sub(font) font.Dispose())
+            GC.Collect()
+            GC.WaitForPendingFinalizers()
+        End If
         Dim app = Activator.CreateInstance(GetType(Form1).Assembly.GetType("My.MyApplication"), True)
         app.GetType().GetMethod("OnCreateMainForm", Flags).Invoke(app, Nothing)
         Dim f = CType(app.GetType().GetProperty("MainForm", Flags).GetValue(app), Form1)
         f.Show()
         Application.DoEvents()
         shown = f
+        shownFonts = f.Controls.Cast(Of Control)().Select(Function(c) c.Font).Where(Function(font) font IsNot f.Font).ToList()
         Return f
     End Function
 

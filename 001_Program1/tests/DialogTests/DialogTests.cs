@@ -15,6 +15,10 @@ public class DialogTests
   static Form3 Open(string crit = "2.5", string metr = "0.1")
   {
     File.WriteAllLines(Input, new[] { "test cell", "CRIT    " + crit, "METR    " + metr, "CELL    4.0 4.05 6.0 90 90.8 90", "LATTICE P", "END" });
+    // The fonts of the forms closed before are finalized while this thread waits: libgdiplus can
+    // crash when the finalizer thread deletes a font while another thread draws text.
+    GC.Collect();
+    GC.WaitForPendingFinalizers();
     var f = new Form3();
     f.Show();
     Application.DoEvents();
