@@ -175,7 +175,8 @@ public class EditorSessionTests : IClassFixture<EditorSession>
     editor.Type("10");
     editor.Type("8");
     editor.Type("22");
-    EditorSession.WaitFor(() => Program.lay_fg1.GetLength(1) == 10);
+    // The map size is set last, after both layers.
+    EditorSession.WaitFor(() => Program.map_height1 == 8);
     Window.OnKeyUp(82);
     Assert.Equal(new[] { 10, 8 }, new[] { Program.map_width1, Program.map_height1 });
     Assert.Equal(MapData.Layer(0)[3, 5], Program.lay_bg1[5, 7]);
@@ -231,8 +232,9 @@ public class EditorSessionTests : IClassFixture<EditorSession>
     editor.Type("clear_foreground");
     editor.Type("delete_all_collisions");
     editor.Type("delete_all_objects");
-    EditorSession.WaitFor(() => Program.gobjs1.Count == 0);
-    Assert.Equal(-1, Program.inspector_id1);
+    // delete_all_objects clears the list and then closes the object editor.
+    EditorSession.WaitFor(() => Program.inspector_id1 == -1);
+    Assert.Empty(Program.gobjs1);
     Assert.Empty(Program.clsn1);
     Assert.All(Program.lay_bg1.Cast<byte>().Concat(Program.lay_fg1.Cast<byte>()), b => Assert.Equal(0, b));
   }
