@@ -88,6 +88,14 @@ namespace Program1
     }
     
     /// <summary>
+    /// True when the window point (x, y) lies on the map, with the camera where it is now.
+    /// </summary>
+    public static bool onmap1(int x, int y)
+    {
+      return inrange1(off_x1 + x - 450, 0, map_width1 * tile_size1 - 1) & inrange1(off_y1 + y - 300, 0, map_height1 * tile_size1 - 1);
+    }
+    
+    /// <summary>
     /// Returns the texts between each non-overlapping b...c pair, in order. The end marker is
     /// searched for only after the start marker, and an unmatched start ends the scan. With no
     /// match the result is empty, so callers that index [0] need at least one match.
@@ -597,7 +605,7 @@ namespace Program1
         need_redraw1 = true;
       }
       else
-      if (showpalette1 & b == 1 & inrange1(off_x1 + x - 450, 0, map_width1 * tile_size1 - 1) & inrange1(off_y1 + y - 300, 0, map_height1 * tile_size1 - 1))
+      if (showpalette1 & b == 1 & onmap1(x, y))
       {
         // A click outside the open palette picks the tile under the cursor from the current layer,
         // where the cursor is on the map.
@@ -625,7 +633,7 @@ namespace Program1
         if (b != 1 | inspector_mode1) return;
         // Holding the left button paints draw_idx1 into the cell under the cursor: row = world y /
         // tile size, column = world x / tile size. Outside the map nothing is painted.
-        if (!inrange1(off_x1 + x - 450, 0, map_width1 * tile_size1 - 1) | !inrange1(off_y1 + y - 300, 0, map_height1 * tile_size1 - 1)) return;
+        if (!onmap1(x, y)) return;
         if (draw_in_bg1) lay_bg1[(off_y1 + y - 300) / tile_size1,(off_x1 + x - 450) / tile_size1] = (byte)draw_idx1; else lay_fg1[(off_y1 + y - 300) / tile_size1,(off_x1 + x - 450) / tile_size1] = (byte)draw_idx1;
         need_redraw1 = true;
       }
