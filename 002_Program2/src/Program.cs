@@ -20,7 +20,7 @@ namespace Program2
 			InitModule();
 			InitVariables();
 			Run();
-			PABCSystem_implementation______.PABCSystem_implementation______.af();
+			PABCSystem_implementation______.PABCSystem_implementation______.__FinalizeModule__();
 		}
 		public static void Run()
 		{
@@ -44,8 +44,8 @@ namespace Program2
 				PABCSystem.PABCSystem.IsConsoleApplication = true;
 				PABCSystem.PABCSystem.__CONFIG__.Add("locale", (object)"ru");
 				PABCSystem.PABCSystem.__CONFIG__.Add("full_locale", (object)"ru-RU");
-				PABCSystem_implementation______.PABCSystem_implementation______.ae();
-				PABCExtensions_implementation______.PABCExtensions_implementation______.ag();
+				PABCSystem_implementation______.PABCSystem_implementation______.__InitModule__();
+				PABCExtensions_implementation______.PABCExtensions_implementation______.__InitModule__();
 			}
 		}
 		public static void InitVariables()

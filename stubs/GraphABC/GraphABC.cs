@@ -337,7 +337,7 @@ namespace GraphABCHelper_implementation______
   public static class GraphABCHelper_implementation______
   {
     /// <summary>Start of the GraphABCHelper module; the stand-in has nothing to prepare.</summary>
-    public static void cq() { }
+    public static void __InitModule__() { }
   }
 }
 
@@ -346,9 +346,9 @@ namespace GraphABC_implementation______
   public static class GraphABC_implementation______
   {
     /// <summary>Start of the GraphABC module: opens the window.</summary>
-    public static void cr() => GraphABC.GraphABC.OpenWindow();
+    public static void __InitModule__() => GraphABC.GraphABC.OpenWindow();
 
     /// <summary>End of the GraphABC module: the program lasts until the window is closed.</summary>
-    public static void cs() => GraphABC.GraphABC.WaitWindowClosed();
+    public static void __FinalizeModule__() => GraphABC.GraphABC.WaitWindowClosed();
   }
 }

@@ -221,13 +221,7 @@ namespace PABCSystem
     }
 
     /// <summary>Concatenation of a string and a value, as compiled Pascal code builds strings.</summary>
-    public static string cl(string a, object b) => a + Str(b);
-
-    /// <summary>Appends b to a in place (Pascal's a += b).</summary>
-    public static void cm(ref string a, string b)
-    {
-      a += b;
-    }
+    public static string Concat(string a, object b) => a + Str(b);
   }
 }
 
@@ -252,13 +246,9 @@ namespace PABCSystem_implementation______
   /// <summary>The compiler's start and finish of the PABCSystem module.</summary>
   public static class PABCSystem_implementation______
   {
-    public static void ae() => PABCSystem.PABCSystem.__InitModule__();
+    public static void __InitModule__() => PABCSystem.PABCSystem.__InitModule__();
 
-    public static void af() => PABCSystem.PABCSystem.Flush();
-
-    public static void co() => PABCSystem.PABCSystem.__InitModule__();
-
-    public static void cp() => PABCSystem.PABCSystem.Flush();
+    public static void __FinalizeModule__() => PABCSystem.PABCSystem.Flush();
 
     public static bool IsDigit(char c) => c >= '0' && c <= '9';
   }
@@ -268,6 +258,6 @@ namespace PABCExtensions_implementation______
 {
   public static class PABCExtensions_implementation______
   {
-    public static void ag() => PABCExtensions.PABCExtensions.__InitModule__();
+    public static void __InitModule__() => PABCExtensions.PABCExtensions.__InitModule__();
   }
 }

@@ -75,8 +75,8 @@ namespace Program1
       __InitModule__();
       init_globals1();
       main1();
-      GraphABC_implementation______.GraphABC_implementation______.cs();
-      PABCSystem_implementation______.PABCSystem_implementation______.cp();
+      GraphABC_implementation______.GraphABC_implementation______.__FinalizeModule__();
+      PABCSystem_implementation______.PABCSystem_implementation______.__FinalizeModule__();
     }
     
     /// <summary>
@@ -855,7 +855,7 @@ namespace Program1
       d /= ((System.Array)b).Length;
       foreach (Point g in b)
       {
-        e += PABCSystem.PABCSystem.cl(PABCSystem.PABCSystem.Round(g.X - c) + ",", PABCSystem.PABCSystem.Round(g.Y - d)) + " ";
+        e += PABCSystem.PABCSystem.Concat(PABCSystem.PABCSystem.Round(g.X - c) + ",", PABCSystem.PABCSystem.Round(g.Y - d)) + " ";
       }
 
       e = e.Substring(0, e.Length - 1);
@@ -973,7 +973,7 @@ namespace Program1
       lock (gobjs1)
       foreach (gobj1 obj in gobjs1)
       {
-        PABCSystem.PABCSystem.cm(ref e, obj.tostring1(d) + "\n");
+        e += obj.tostring1(d) + "\n";
         // Ids run 1..n for objects and continue from n + 1 for colliders, so no id repeats in the
         // file.
         d++;
@@ -984,7 +984,7 @@ namespace Program1
       lock (clsn1)
       foreach (Point[] pts in clsn1)
       {
-        PABCSystem.PABCSystem.cm(ref f, clsn_tostr1(d, pts) + "\n");
+        f += clsn_tostr1(d, pts) + "\n";
         d++;
       }
 
@@ -1014,10 +1014,10 @@ namespace Program1
         {
           int _to=dirs.Count - 1;
           for(int i=0; i<=_to; i++)
-          PABCSystem.PABCSystem.cm(ref list, dirs[i].Substring(dirs[i].LastIndexOf('\\') + 1) + "\n");
+          list += dirs[i].Substring(dirs[i].LastIndexOf('\\') + 1) + "\n";
         }
 
-        if (PABCSystem.PABCSystem.FileExists("map.tmx")) PABCSystem.PABCSystem.cm(ref list, "\nDate of the last map change: " + System.IO.File.GetLastWriteTime("map.tmx") + "\n"); else PABCSystem.PABCSystem.cm(ref list, "\nWARNING! there is no map loaded in the workspace, do it with \"import\" command\n");
+        if (PABCSystem.PABCSystem.FileExists("map.tmx")) list += "\nDate of the last map change: " + System.IO.File.GetLastWriteTime("map.tmx") + "\n"; else list += "\nWARNING! there is no map loaded in the workspace, do it with \"import\" command\n";
         TextOut(10, 10, "Map manager\n     export [name]  -  save map to library\n     import [name]  -  load map into workspace\n     delete [name]  -  exclude map from library\n     hit ENTER (without command input) to edit map in workspace\n\nMaps in library:\n" + list);
         Redraw();
         // Input is split on spaces, and an empty line leaves the menu for the editor. export,
@@ -1143,7 +1143,7 @@ namespace Program1
               }              
             }
 
-            TextOut(10, 553, "Page: " + PABCSystem.PABCSystem.cl((page + "") + "/", sprites1.Count / 40) + " Enter page or: \"remove [name]\" to delete picture, \"insert [name] [x1] [y1] [x2] [y2]\" to insert frame, \"find [name]\"");
+            TextOut(10, 553, "Page: " + PABCSystem.PABCSystem.Concat((page + "") + "/", sprites1.Count / 40) + " Enter page or: \"remove [name]\" to delete picture, \"insert [name] [x1] [y1] [x2] [y2]\" to insert frame, \"find [name]\"");
             Redraw();
             System.Array.Resize(ref sprite_sep1, 1);
             sprite_sep1[0] = ' ';
@@ -1206,10 +1206,10 @@ namespace Program1
             {
               int _to=gobjs1[inspector_id1].props1.Count - 1;
               for(int i=0; i<=_to; i++)
-              PABCSystem.PABCSystem.cm(ref props, (gobjs1[inspector_id1].props1[i].Key) + " = " + gobjs1[inspector_id1].props1[i].Value + "\n");
+              props += (gobjs1[inspector_id1].props1[i].Key) + " = " + gobjs1[inspector_id1].props1[i].Value + "\n";
             }
 
-            TextOut(10, 10, PABCSystem.PABCSystem.cl(PABCSystem.PABCSystem.cl("Object Editor\n\nName: " + gobjs1[inspector_id1].name1 + "\nX pos: ", gobjs1[inspector_id1].x1) + "\nY pos: ", gobjs1[inspector_id1].y1) + "\nProps: " + props + "\nCommand list:\n   name [newname]  -  rename object\n   addprop [name] [value]  -  add new property\n   setprop [name] [value]  -  set property value\n   delprop [index]  -  delete property by index\n   delete  -  delete current object          totop  -  make it first in draw order\n   exit  -  close object editor        light  -  change lighting (day/night)\nGeneral commands:\n   delete_all_collisions\n   delete_all_objects\n   clear_background\n   clear_foreground\n\nObjects:\n   spritefg - sprite on foreground (image name from \"sprite\" property)\n   spritebg - sprite on background (image name from \"sprite\" property)\n   wp_p_00 - weapon spawner (weapon list in \"weapon\" property, for example \"machete,ak47\")\n   sp_p_00 - player spawner (no properties)      ctf_sp_1 - ctf spawner (no properties)\n   fp_b_1 - flag stations (in \"sprite\" property must be \"flagStationOrange\" or \"flagStationBlue\")     fp_1  -  flag spawner\n\nFull weapon list: m93ba, flame, m14, ak47, tavor, xm8, minigun, gasnade, fragnade, empnade, machete, riot, smaw, rg6,\nphasr, shotgun, m16, sawgun, tec9, mp5, uzi, proxynade, emp, healthpack, boosttank");
+            TextOut(10, 10, PABCSystem.PABCSystem.Concat(PABCSystem.PABCSystem.Concat("Object Editor\n\nName: " + gobjs1[inspector_id1].name1 + "\nX pos: ", gobjs1[inspector_id1].x1) + "\nY pos: ", gobjs1[inspector_id1].y1) + "\nProps: " + props + "\nCommand list:\n   name [newname]  -  rename object\n   addprop [name] [value]  -  add new property\n   setprop [name] [value]  -  set property value\n   delprop [index]  -  delete property by index\n   delete  -  delete current object          totop  -  make it first in draw order\n   exit  -  close object editor        light  -  change lighting (day/night)\nGeneral commands:\n   delete_all_collisions\n   delete_all_objects\n   clear_background\n   clear_foreground\n\nObjects:\n   spritefg - sprite on foreground (image name from \"sprite\" property)\n   spritebg - sprite on background (image name from \"sprite\" property)\n   wp_p_00 - weapon spawner (weapon list in \"weapon\" property, for example \"machete,ak47\")\n   sp_p_00 - player spawner (no properties)      ctf_sp_1 - ctf spawner (no properties)\n   fp_b_1 - flag stations (in \"sprite\" property must be \"flagStationOrange\" or \"flagStationBlue\")     fp_1  -  flag spawner\n\nFull weapon list: m93ba, flame, m14, ak47, tavor, xm8, minigun, gasnade, fragnade, empnade, machete, riot, smaw, rg6,\nphasr, shotgun, m16, sawgun, tec9, mp5, uzi, proxynade, emp, healthpack, boosttank");
             Redraw();
             System.Array.Resize(ref editor_sep1, 1);
             editor_sep1[0] = ' ';
@@ -1426,9 +1426,9 @@ namespace Program1
         PABCSystem.PABCSystem.IsConsoleApplication = false;
         PABCSystem.PABCSystem.__CONFIG__.Add("locale", "ru");
         PABCSystem.PABCSystem.__CONFIG__.Add("full_locale", "ru-RU");
-        PABCSystem_implementation______.PABCSystem_implementation______.co();
-        GraphABCHelper_implementation______.GraphABCHelper_implementation______.cq();
-        GraphABC_implementation______.GraphABC_implementation______.cr();
+        PABCSystem_implementation______.PABCSystem_implementation______.__InitModule__();
+        GraphABCHelper_implementation______.GraphABCHelper_implementation______.__InitModule__();
+        GraphABC_implementation______.GraphABC_implementation______.__InitModule__();
       }
       
     }
@@ -1504,7 +1504,7 @@ namespace Program1
           int _to=this.props1.Count - 1;
           for(int b=0; b<=_to; b++)
           {
-            PABCSystem.PABCSystem.cm(ref result, "   <property name=\"" + this.props1[b].Key + "\" value=\"" + this.props1[b].Value + "\"/>\n");
+            result += "   <property name=\"" + this.props1[b].Key + "\" value=\"" + this.props1[b].Value + "\"/>\n";
           }          
         }
 
