@@ -123,10 +123,9 @@ namespace Program1
     /// </summary>
     public static string rbetw1(string a, string b, string c, string[] d)
     {
-      string e="";
       int f=0;
       int g=0;
-      while (g < a.Length & f < ((System.Array)d).Length)
+      while (g < a.Length & f < d.Length)
       {
         int h=a.IndexOf(b, g);
         if (h == -1) break;
@@ -138,8 +137,7 @@ namespace Program1
         f++;
       }
 
-      e = a;
-      return e;
+      return a;
     }
     
     public static Picture setsize1(Picture a, int w, int h)
@@ -160,13 +158,11 @@ namespace Program1
     /// </summary>
     public static string trim1(string a)
     {
-      string result="";
       int b=1;
       int c=a.Length;
       while (b <= a.Length && (a[b - 1] == ' ' | a[b - 1] == '\t' | a[b - 1] == '\n')) b++;
       while (c > b && (a[c - 1] == ' ' | a[c - 1] == '\t' | a[c - 1] == '\n')) c--;
-      result = a.Substring(b - 1, c - b + 1);
-      return result;
+      return a.Substring(b - 1, c - b + 1);
     }
     
     /// <summary>
@@ -176,14 +172,11 @@ namespace Program1
     public static Picture gen_sky1(int x, int y, System.Drawing.Color fr1, System.Drawing.Color to1)
     {
       Picture result=new Picture(x, y);
+      for(int a=0; a<y; a++)
       {
-        int _to=y - 1;
-        for(int a=0; a<=_to; a++)
-        {
-          SetPenColor(RGB((byte)(fr1.R + (to1.R - fr1.R) * a / y), (byte)(fr1.G + (to1.G - fr1.G) * a / y), (byte)(fr1.B + (to1.B - fr1.B) * a / y)));
-          result.Line(0, a, x, a);
-        }        
-      }
+        SetPenColor(RGB((byte)(fr1.R + (to1.R - fr1.R) * a / y), (byte)(fr1.G + (to1.G - fr1.G) * a / y), (byte)(fr1.B + (to1.B - fr1.B) * a / y)));
+        result.Line(0, a, x, a);
+      }        
 
       return result;
     }
@@ -217,12 +210,9 @@ namespace Program1
       // Each tile entry is 4 bytes and only the first byte of each is kept, so tile ids must fit
       // in a byte. Entries are row-major with b per row: with b = 100, entry 250 goes to row 2,
       // column 50. The row count comes from the data length.
-      result = new byte[((System.Array)c).Length / 4 / b,b];
-      {
-        int _to=((System.Array)c).Length / 4 - 1;
-        for(int i=0; i<=_to; i++)
-        result[i / b,i % b] = c[i * 4];
-      }
+      result = new byte[c.Length / 4 / b,b];
+      for(int i=0; i<c.Length / 4; i++)
+      result[i / b,i % b] = c[i * 4];
 
       return result;
     }
@@ -230,21 +220,17 @@ namespace Program1
     public static Picture[] explode1(Picture a, int b)
     {
       Picture[] result=new Picture[a.Width / b * (a.Height / b)];
+      for(int c=0; c<a.Height / b; c++)
       {
-        int _to=a.Height / b - 1;
-        for(int c=0; c<=_to; c++)
+        for(int d=0; d<a.Width / b; d++)
         {
-          int _to1=a.Width / b - 1;
-          for(int d=0; d<=_to1; d++)
-          {
-            Picture e=new Picture(b, b);
-            // Tiles are read with a 2 px gap between neighbours. With b = 32, column 1 starts at x
-            // = 34 and row 2 at y = 68. Tiles per row are counted as Width / b.
-            e.CopyRect(new System.Drawing.Rectangle(0, 0, b, b), a, new System.Drawing.Rectangle(d * 2 + d * b, c * 2 + c * b, b, b));
-            result[d + c * (a.Width / b)] = e;
-          }          
-        }        
-      }
+          Picture e=new Picture(b, b);
+          // Tiles are read with a 2 px gap between neighbours. With b = 32, column 1 starts at x
+          // = 34 and row 2 at y = 68. Tiles per row are counted as Width / b.
+          e.CopyRect(new System.Drawing.Rectangle(0, 0, b, b), a, new System.Drawing.Rectangle(d * 2 + d * b, c * 2 + c * b, b, b));
+          result[d + c * (a.Width / b)] = e;
+        }          
+      }        
 
       return result;
     }
@@ -297,11 +283,9 @@ namespace Program1
       int c=PABCSystem.PABCSystem.Max(0, off_y1 - 300 - tile_size1);
       int d=PABCSystem.PABCSystem.Min(map_width1 * tile_size1 - tile_size1, b + 900 + tile_size1);
       int e=PABCSystem.PABCSystem.Min(map_height1 * tile_size1 - tile_size1, c + 900 + tile_size1);
-      int _for=c / tile_size1;
-      for(int f=_for; f<=e / tile_size1; f++)
+      for(int f=c / tile_size1; f<=e / tile_size1; f++)
       {
-        int _for1=b / tile_size1;
-        for(int g=_for1; g<=d / tile_size1; g++)
+        for(int g=b / tile_size1; g<=d / tile_size1; g++)
         {
           // 0 means no tile; tile id n is drawn from tls1[n - 1].
           int h=a[f,g] - 1;
@@ -316,38 +300,23 @@ namespace Program1
     {
       List<Point[]> result=new List<Point[]>();
       string[] b=betw1(a, "<object", "/object>");
-      char[] sep1 = null;
-      char[] sep2 = null;
-      char[] sep3 = null;
+      for(int c=0; c<b.Length; c++)
       {
-        int _to=((System.Array)b).Length - 1;
-        for(int c=0; c<=_to; c++)
+        string d=b[c];
+        // Polygon points are relative to the object's x and y and are turned into absolute,
+        // rounded points. Each object needs x, y and points attributes.
+        double e=StrToFloat(betw1(d, "x=\"", "\"")[0]);
+        double f=StrToFloat(betw1(d, "y=\"", "\"")[0]);
+        string g=betw1(d, "points=\"", "\"")[0];
+        string[] h=g.Split(' ');
+        Point[] i=new Point[h.Length];
+        for(int j=0; j<h.Length; j++)
         {
-          string d=b[c];
-          // Polygon points are relative to the object's x and y and are turned into absolute,
-          // rounded points. Each object needs x, y and points attributes.
-          double e=StrToFloat(betw1(d, "x=\"", "\"")[0]);
-          double f=StrToFloat(betw1(d, "y=\"", "\"")[0]);
-          string g=betw1(d, "points=\"", "\"")[0];
-          System.Array.Resize(ref sep1, 1);
-          sep1[0] = ' ';
-          string[] h=g.Split(sep1);
-          Point[] i=new Point[((System.Array)h).Length];
-          {
-            int _to1=((System.Array)h).Length - 1;
-            for(int j=0; j<=_to1; j++)
-            {
-              System.Array.Resize(ref sep2, 1);
-              sep2[0] = ',';
-              System.Array.Resize(ref sep3, 1);
-              sep3[0] = ',';
-              i[j] = new Point(PABCSystem.PABCSystem.Round(StrToFloat(h[j].Split(sep2)[0]) + e), PABCSystem.PABCSystem.Round(StrToFloat(h[j].Split(sep3)[1]) + f));
-            }            
-          }
+          i[j] = new Point(PABCSystem.PABCSystem.Round(StrToFloat(h[j].Split(',')[0]) + e), PABCSystem.PABCSystem.Round(StrToFloat(h[j].Split(',')[1]) + f));
+        }            
 
-          result.Add(i);
-        }        
-      }
+        result.Add(i);
+      }        
 
       return result;
     }
@@ -362,15 +331,12 @@ namespace Program1
       lock (clsn1)
       foreach (Point[] a in clsn1)
       {
-        Point[] b=new Point[((System.Array)a).Length];
-        {
-          int _to=((System.Array)a).Length - 1;
-          for(int c=0; c<=_to; c++)
-          b[c] = new Point(a[c].X - off_x1 + 450, a[c].Y - off_y1 + 300);
-        }
+        Point[] b=new Point[a.Length];
+        for(int c=0; c<a.Length; c++)
+        b[c] = new Point(a[c].X - off_x1 + 450, a[c].Y - off_y1 + 300);
 
         // A collider with a single point is drawn as a small circle.
-        if (((System.Array)b).Length > 1) Polygon(b); else GraphABC.GraphABC.DrawCircle(b[0].X, b[0].Y, 3);
+        if (b.Length > 1) Polygon(b); else GraphABC.GraphABC.DrawCircle(b[0].X, b[0].Y, 3);
       }
 
     }
@@ -380,7 +346,6 @@ namespace Program1
     /// </summary>
     public static string replaceall1(string a, string b, string c)
     {
-      string result="";
       int d=0;
       while (true)
       {
@@ -390,8 +355,7 @@ namespace Program1
         d = e + c.Length;
       }
 
-      result = a;
-      return result;
+      return a;
     }
     
     public static List<gobj1> read_objects1(string a)
@@ -401,11 +365,8 @@ namespace Program1
       // "</object>/>" is then collapsed. This way both forms end in "/object>" for the second
       // split.
       string[] b=betw1(a, "<object", "/>");
-      {
-        int _to=((System.Array)b).Length - 1;
-        for(int c=0; c<=_to; c++)
-        if (!b[c].Contains("<properties")) b[c]+="</object>";
-      }
+      for(int c=0; c<b.Length; c++)
+      if (!b[c].Contains("<properties")) b[c]+="</object>";
 
       a = rbetw1(a, "<object", "/>", b);
       a = replaceall1(a, "</object>/>", "</object>");
@@ -432,11 +393,8 @@ namespace Program1
     /// </summary>
     public static int pairinlist1(List<KeyValuePair<string, string>> a, string b)
     {
-      {
-        int _to=a.Count - 1;
-        for(int c=0; c<=_to; c++)
-        if (a[c].Key == b) return c;
-      }
+      for(int c=0; c<a.Count; c++)
+      if (a[c].Key == b) return c;
 
       return -1;
     }
@@ -474,19 +432,13 @@ namespace Program1
     {
       SetPenColor(System.Drawing.Color.Gray);
       SetPenWidth(1);
-      {
-        // Lines are shifted by the offset modulo the cell size, so they stay on tile edges while
-        // the camera moves.
-        int _to=WindowWidth() / a;
-        for(int b=0; b<=_to; b++)
-        Line(b * a - (off_x1 - 450) % a, 0, b * a - (off_x1 - 450) % a, WindowHeight());
-      }
+      // Lines are shifted by the offset modulo the cell size, so they stay on tile edges while
+      // the camera moves.
+      for(int b=0; b<=WindowWidth() / a; b++)
+      Line(b * a - (off_x1 - 450) % a, 0, b * a - (off_x1 - 450) % a, WindowHeight());
 
-      {
-        int _to1=WindowHeight() / a;
-        for(int c=0; c<=_to1; c++)
-        Line(0, c * a - (off_y1 - 300) % a, WindowWidth(), c * a - (off_y1 - 300) % a);
-      }
+      for(int c=0; c<=WindowHeight() / a; c++)
+      Line(0, c * a - (off_y1 - 300) % a, WindowWidth(), c * a - (off_y1 - 300) % a);
 
     }
     
@@ -499,15 +451,11 @@ namespace Program1
       // The whole tile texture is scaled to 495 px and split into a 15 x 15 grid of 33 px cells.
       // down1 and the palette highlight rely on these sizes.
       result.CopyRect(new System.Drawing.Rectangle(0, 0, 495, 495), setsize1(tiles1, 495, 495), new System.Drawing.Rectangle(0, 0, 495, 495));
+      for(int a=0; a<=14; a++)
       {
-        int _to=14;
-        for(int a=0; a<=_to; a++)
-        {
-          int _to1=14;
-          for(int b=0; b<=_to1; b++)
-          result.Rectangle(b * 33, a * 33, b * 33 + 33, a * 33 + 33);
-        }        
-      }
+        for(int b=0; b<=14; b++)
+        result.Rectangle(b * 33, a * 33, b * 33 + 33, a * 33 + 33);
+      }        
 
       return result;
     }
@@ -518,33 +466,26 @@ namespace Program1
     /// </summary>
     public static KeyValuePair<int, int> point_idx1(Point a)
     {
+      for(int b=0; b<clsn1.Count; b++)
       {
-        int _to=clsn1.Count - 1;
-        for(int b=0; b<=_to; b++)
-        {
-          int _to1=((System.Array)clsn1[b]).Length - 1;
-          for(int c=0; c<=_to1; c++)
-          if (PABCSystem.PABCSystem.Sqr(a.X - clsn1[b][c].X) + PABCSystem.PABCSystem.Sqr(a.Y - clsn1[b][c].Y) < PABCSystem.PABCSystem.Sqr(10)) return new KeyValuePair<int, int>(b, c);
-        }        
-      }
+        for(int c=0; c<clsn1[b].Length; c++)
+        if (PABCSystem.PABCSystem.Sqr(a.X - clsn1[b][c].X) + PABCSystem.PABCSystem.Sqr(a.Y - clsn1[b][c].Y) < PABCSystem.PABCSystem.Sqr(10)) return new KeyValuePair<int, int>(b, c);
+      }        
 
       return new KeyValuePair<int, int>(-1, -1);
     }
     
     public static int object_idx1(Point a)
     {
+      for(int b=0; b<gobjs1.Count; b++)
       {
-        int _to=gobjs1.Count - 1;
-        for(int b=0; b<=_to; b++)
-        {
-          gobj1 c=gobjs1[b];
-          // The hit box assumes 9 px per character and 18 px of height, plus the 5 px margin used
-          // by draw_objs1. It works in world coordinates.
-          int d=c.name1.Length * 9;
-          int e=18;
-          if (inrange1(a.X, PABCSystem.PABCSystem.Round(c.x1) - d / 2 - 5, PABCSystem.PABCSystem.Round(c.x1) + d / 2 + 5) & inrange1(a.Y, PABCSystem.PABCSystem.Round(c.y1) - e / 2 - 5, PABCSystem.PABCSystem.Round(c.y1) + e / 2 + 5)) return b;
-        }        
-      }
+        gobj1 c=gobjs1[b];
+        // The hit box assumes 9 px per character and 18 px of height, plus the 5 px margin used
+        // by draw_objs1. It works in world coordinates.
+        int d=c.name1.Length * 9;
+        int e=18;
+        if (inrange1(a.X, PABCSystem.PABCSystem.Round(c.x1) - d / 2 - 5, PABCSystem.PABCSystem.Round(c.x1) + d / 2 + 5) & inrange1(a.Y, PABCSystem.PABCSystem.Round(c.y1) - e / 2 - 5, PABCSystem.PABCSystem.Round(c.y1) + e / 2 + 5)) return b;
+      }        
 
       return -1;
     }
@@ -558,7 +499,7 @@ namespace Program1
         int a=object_idx1(new Point(x + off_x1 - 450, y + off_y1 - 300));
         // A click on empty space adds an object named Empty there. A click on an object sets
         // inspector_id1, which the main loop turns into the object editor.
-        if (a == -1) lock (gobjs1) gobjs1.Add(new gobj1("Empty", (double)(x + off_x1 - 450), (double)(y + off_y1 - 300))); else inspector_id1 = a;
+        if (a == -1) lock (gobjs1) gobjs1.Add(new gobj1("Empty", x + off_x1 - 450, y + off_y1 - 300)); else inspector_id1 = a;
         need_redraw1 = true;
       }
       else
@@ -682,17 +623,13 @@ namespace Program1
       }
       
       result = new byte[h,w];
+      // Cells whose new position falls outside h x w are dropped. New cells not covered by the
+      // old matrix stay 0, which means empty.
+      for(int f=0; f<c; f++)
       {
-        int _to=c - 1;
-        // Cells whose new position falls outside h x w are dropped. New cells not covered by the
-        // old matrix stay 0, which means empty.
-        for(int f=0; f<=_to; f++)
-        {
-          int _to1=b - 1;
-          for(int g=0; g<=_to1; g++)
-          if (inrange1(f + e, 0, h - 1) & inrange1(g + d, 0, w - 1)) result[f + e,g + d] = a[f,g];
-        }        
-      }
+        for(int g=0; g<b; g++)
+        if (inrange1(f + e, 0, h - 1) & inrange1(g + d, 0, w - 1)) result[f + e,g + d] = a[f,g];
+      }        
 
       // resize_matrix1 runs once per layer, so each call moves colliders and objects by half the
       // cell shift. With a shift of 5 cells and 32 px tiles that is 80 px per call, 160 px after
@@ -702,11 +639,8 @@ namespace Program1
       lock (clsn1)
       foreach (Point[] pts in clsn1)
       {
-        {
-          int _to=((System.Array)pts).Length - 1;
-          for(int i=0; i<=_to; i++)
-          pts[i] = new Point(pts[i].X + d, pts[i].Y + e);
-        }
+        for(int i=0; i<pts.Length; i++)
+        pts[i] = new Point(pts[i].X + d, pts[i].Y + e);
 
       }
 
@@ -726,7 +660,6 @@ namespace Program1
       string[] c=betw1(b, "<key>", "</dict>");
       // The dictionary is cleared before refilling so that removed frames disappear.
       sprites1.Clear();
-      char[] g = null;
       foreach (string d in c)
       {
         // Each chunk runs from a frame's name key to the end of its dict. The first {{x,y},{w,h}}
@@ -735,9 +668,7 @@ namespace Program1
         string e=betw1(d, "{{", "}}")[0];
         e = replaceall1(e, "{", "");
         e = replaceall1(e, "}", "");
-        System.Array.Resize(ref g, 1);
-        g[0] = ',';
-        string[] f=e.Split(g);
+        string[] f=e.Split(',');
         int h=StrToInt(f[0]);
         int i=StrToInt(f[1]);
         int j=StrToInt(f[2]);
@@ -759,19 +690,14 @@ namespace Program1
       // Samples one pixel every 10 px and returns the inverse of their mean colour. The image must
       // be at least 10 x 10, or e is 0.
       int e=a.Width / 10 * (a.Height / 10);
+      for(int f=0; f<a.Height / 10; f++)
       {
-        int _to=a.Height / 10 - 1;
-        for(int f=0; f<=_to; f++)
+        for(int g=0; g<a.Width / 10; g++)
         {
-          int _to1=a.Width / 10 - 1;
-          for(int g=0; g<=_to1; g++)
-          {
-            System.Drawing.Color h=a.GetPixel(g * 10, f * 10);
-            b += h.R;
-            c += h.G;
-            d += h.B;
-          }
-          
+          System.Drawing.Color h=a.GetPixel(g * 10, f * 10);
+          b += h.R;
+          c += h.G;
+          d += h.B;
         }
         
       }
@@ -797,11 +723,8 @@ namespace Program1
 
     public static bool isnumber1(string a)
     {
-      {
-        int _to=a.Length;
-        for(int b=1; b<=_to; b++)
-        if (!PABCSystem_implementation______.PABCSystem_implementation______.IsDigit(a[b - 1])) return false;
-      }
+      for(int b=1; b<=a.Length; b++)
+      if (!PABCSystem_implementation______.PABCSystem_implementation______.IsDigit(a[b - 1])) return false;
       // Digits only and non-empty; no sign is accepted.
       return !(a.Length == 0);
     }
@@ -834,10 +757,9 @@ namespace Program1
     
     public static string clsn_tostr1(int a, Point[] b)
     {
-      string result="";
       // The method works on a copy, so the caller's points are not changed.
-      Point[] copy=new Point[((System.Array)b).Length];
-      System.Array.ConstrainedCopy(b, 0, copy, 0, ((System.Array)copy).Length);
+      Point[] copy=new Point[b.Length];
+      System.Array.ConstrainedCopy(b, 0, copy, 0, copy.Length);
       b = copy;
       int c=0;
       int d=0;
@@ -851,16 +773,15 @@ namespace Program1
       // These are integer centroids. Points are written relative to them, and getcolls1 adds x and
       // y back on load. Example: (0,0), (10,0), (10,10) give centre (6,3) and points -6,-3 4,-3
       // 4,7. An empty array divides by zero.
-      c /= ((System.Array)b).Length;
-      d /= ((System.Array)b).Length;
+      c /= b.Length;
+      d /= b.Length;
       foreach (Point g in b)
       {
         e += PABCSystem.PABCSystem.Concat(PABCSystem.PABCSystem.Round(g.X - c) + ",", PABCSystem.PABCSystem.Round(g.Y - d)) + " ";
       }
 
       e = e.Substring(0, e.Length - 1);
-      result = "<object id=\"" + a + "\" name=\"co_poly\" x=\"" + c + "\" y=\"" + d + "\">\n" + "<polygon points=\"" + e + "\"/>\n" + "</object>";
-      return result;
+      return "<object id=\"" + a + "\" name=\"co_poly\" x=\"" + c + "\" y=\"" + d + "\">\n" + "<polygon points=\"" + e + "\"/>\n" + "</object>";
     }
     
     public static void enumerate_objects1()
@@ -892,40 +813,31 @@ namespace Program1
         
       }
 
+      for(int c=0; c<gobjs1.Count; c++)
       {
-        int _to=gobjs1.Count - 1;
-        for(int c=0; c<=_to; c++)
-        {
-          string d=gobjs1[c].name1;
-          while (d.Length > 0 && char.IsDigit(d[d.Length - 1]))
-          d = d.Substring(0, d.Length - 1);
-          // An object whose whole name equals a group's prefix is numbered as well.
-          if (!a.Contains(d)) continue;
-          gobjs1[c].name1 = d + b[a.IndexOf(d)].ToString().Substring(1);
-          b[a.IndexOf(d)] = b[a.IndexOf(d)] + 1;
-        }        
-      }
+        string d=gobjs1[c].name1;
+        while (d.Length > 0 && char.IsDigit(d[d.Length - 1]))
+        d = d.Substring(0, d.Length - 1);
+        // An object whose whole name equals a group's prefix is numbered as well.
+        if (!a.Contains(d)) continue;
+        gobjs1[c].name1 = d + b[a.IndexOf(d)].ToString().Substring(1);
+        b[a.IndexOf(d)] = b[a.IndexOf(d)] + 1;
+      }        
 
     }
     
     public static string encodelayout1(byte[,] a)
     {
-      string result="";
       byte[] b=new byte[(a.GetUpperBound(0) + 1) * (a.GetUpperBound(1) + 1) * 4];
       int c=0;
+      for(int d=0; d<=a.GetUpperBound(0); d++)
       {
-        int _to=a.GetUpperBound(0);
-        for(int d=0; d<=_to; d++)
+        for(int e=0; e<=a.GetUpperBound(1); e++)
         {
-          int _to1=a.GetUpperBound(1);
-          for(int e=0; e<=_to1; e++)
-          {
-            // This mirrors decodelayout1: each cell is one tile byte followed by three zero bytes,
-            // in row-major order.
-            b[c] = a[d,e];
-            c += 4;
-          }
-          
+          // This mirrors decodelayout1: each cell is one tile byte followed by three zero bytes,
+          // in row-major order.
+          b[c] = a[d,e];
+          c += 4;
         }
         
       }
@@ -938,8 +850,7 @@ namespace Program1
       // give incomplete data.
       h.Dispose();
       b = g.ToArray();
-      result = Convert.ToBase64String(b);
-      return result;
+      return Convert.ToBase64String(b);
     }
     
     public static void save_to_file1(string a)
@@ -952,14 +863,11 @@ namespace Program1
       b = rbetw1(b, "width=\"", "\"", new string[]{map_width1 + ""});
       b = rbetw1(b, "height=\"", "\"", new string[]{map_height1 + ""});
       string[] c=betw1(b, "<layer", "</layer>");
+      for(int i=0; i<c.Length; i++)
       {
-        int _to=((System.Array)c).Length - 1;
-        for(int i=0; i<=_to; i++)
-        {
-          c[i] = rbetw1(c[i], "width=\"", "\"", new string[]{map_width1 + ""});
-          c[i] = rbetw1(c[i], "height=\"", "\"", new string[]{map_height1 + ""});
-        }        
-      }
+        c[i] = rbetw1(c[i], "width=\"", "\"", new string[]{map_width1 + ""});
+        c[i] = rbetw1(c[i], "height=\"", "\"", new string[]{map_height1 + ""});
+      }        
 
       // Only the text inside each layer's data element is replaced; the rest of the map text is
       // kept.
@@ -1011,20 +919,15 @@ namespace Program1
         gen_sky1(WindowWidth(), WindowHeight(), RGB(255, 255, 255), RGB(100, 100, 100)).Draw(0, 0);
         List<string> dirs=System.IO.Directory.EnumerateDirectories(PABCSystem.PABCSystem.GetCurrentDir()).ToList<string>();
         string list="";
-        {
-          int _to=dirs.Count - 1;
-          for(int i=0; i<=_to; i++)
-          list += dirs[i].Substring(dirs[i].LastIndexOf('\\') + 1) + "\n";
-        }
+        for(int i=0; i<dirs.Count; i++)
+        list += dirs[i].Substring(dirs[i].LastIndexOf('\\') + 1) + "\n";
 
         if (PABCSystem.PABCSystem.FileExists("map.tmx")) list += "\nDate of the last map change: " + System.IO.File.GetLastWriteTime("map.tmx") + "\n"; else list += "\nWARNING! there is no map loaded in the workspace, do it with \"import\" command\n";
         TextOut(10, 10, "Map manager\n     export [name]  -  save map to library\n     import [name]  -  load map into workspace\n     delete [name]  -  exclude map from library\n     hit ENTER (without command input) to edit map in workspace\n\nMaps in library:\n" + list);
         Redraw();
         // Input is split on spaces, and an empty line leaves the menu for the editor. export,
         // import and delete need a name in cmd[1].
-        System.Array.Resize(ref menu_sep1, 1);
-        menu_sep1[0] = ' ';
-        string[] cmd=PABCSystem.PABCSystem.ReadString().Split(menu_sep1);
+        string[] cmd=PABCSystem.PABCSystem.ReadString().Split(' ');
         if (cmd[0] == "") break;
         if (cmd[0] == "export")
         {
@@ -1065,7 +968,7 @@ namespace Program1
       if (map1.IndexOf("tilewidth=\"") == -1) fatalerror1("There is no information about tile size");
       tile_size1 = StrToInt(betw1(map1, "tilewidth=\"", "\"")[0]);
       string[] b=betw1(map1, "<layer", "/layer>");
-      if (((System.Array)b).Length != 2) fatalerror1("Wrong map file");
+      if (b.Length != 2) fatalerror1("Wrong map file");
       // The layers may come in either order. After the swap, b[0] must be tilebg and b[1] must be
       // tile.
       if (b[0].IndexOf("name=\"tilebg\"") == -1) PABCSystem.PABCSystem.Swap<string>(ref b[0], ref b[1]);
@@ -1075,15 +978,15 @@ namespace Program1
       // the row length.
       map_width1 = StrToInt(betw1(b[0], "width=\"", "\"")[0]);
       map_height1 = StrToInt(betw1(b[0], "height=\"", "\"")[0]);
-      string c=trim1((betw1(b[0], "<data encoding=\"base64\" compression=\"gzip\">", "</data>")[0]));
-      string d=trim1((betw1(b[1], "<data encoding=\"base64\" compression=\"gzip\">", "</data>")[0]));
+      string c=trim1(betw1(b[0], "<data encoding=\"base64\" compression=\"gzip\">", "</data>")[0]);
+      string d=trim1(betw1(b[1], "<data encoding=\"base64\" compression=\"gzip\">", "</data>")[0]);
       lay_bg1 = decodelayout1(c, map_width1);
       lay_fg1 = decodelayout1(d, map_width1);
       tls1 = explode1(tiles1, tile_size1);
       // The collision and objects groups must each occur exactly once.
-      if (((System.Array)betw1(map1, "<objectgroup name=\"collision\">", "</objectgroup>")).Length != 1) fatalerror1("Wrong collision section");
+      if (betw1(map1, "<objectgroup name=\"collision\">", "</objectgroup>").Length != 1) fatalerror1("Wrong collision section");
       clsn1 = getcolls1(betw1(map1, "<objectgroup name=\"collision\">", "</objectgroup>")[0]);
-      if (((System.Array)betw1(map1, "<objectgroup name=\"objects\">", "</objectgroup>")).Length != 1) fatalerror1("Wrong objects section");
+      if (betw1(map1, "<objectgroup name=\"objects\">", "</objectgroup>").Length != 1) fatalerror1("Wrong objects section");
       gobjs1 = read_objects1(betw1(map1, "<objectgroup name=\"objects\">", "</objectgroup>")[0]);
       if (!PABCSystem.PABCSystem.FileExists("menuTexture.png")) fatalerror1("There is no \"menuTexture.png\" file (apk/assets/sd/menuTexture.png)");
       if (!PABCSystem.PABCSystem.FileExists("menuTexture.plist")) fatalerror1("There is no \"menuTexture.plist\" file (apk/assets/sd/menuTexture.plist)");
@@ -1120,35 +1023,30 @@ namespace Program1
             int row=0;
             string[] names=sprites1.Keys.ToArray();
             SetFontColor(System.Drawing.Color.Lime);
+            // A page holds 40 frames, 8 per row, in 110 px cells.
+            for(int j=first; j<=PABCSystem.PABCSystem.Min(first + 39, sprites1.Count - 1); j++)
             {
-              // A page holds 40 frames, 8 per row, in 110 px cells.
-              int _to=PABCSystem.PABCSystem.Min(first + 39, sprites1.Count - 1);
-              for(int j=first; j<=_to; j++)
+              int k=10 + col * 110;
+              int l=10 + row * 110;
+              Picture m=sprites1[names[j]];
+              Point n=propresize1(cell, new Point(m.Width, m.Height));
+              m = setsize1(m, n.X, n.Y);
+              m.Draw(k + (cell.X / 2 - n.X / 2), l + (cell.Y / 2 - n.Y / 2));
+              Rectangle(k, l, k + cell.X, l + cell.Y);
+              textout1(k + cell.X / 2, l + cell.Y / 2, 45, names[j]);
+              col++;
+              if (col == 8)
               {
-                int k=10 + col * 110;
-                int l=10 + row * 110;
-                Picture m=sprites1[names[j]];
-                Point n=propresize1(cell, new Point(m.Width, m.Height));
-                m = setsize1(m, n.X, n.Y);
-                m.Draw(k + (cell.X / 2 - n.X / 2), l + (cell.Y / 2 - n.Y / 2));
-                Rectangle(k, l, k + cell.X, l + cell.Y);
-                textout1(k + cell.X / 2, l + cell.Y / 2, 45, names[j]);
-                col++;
-                if (col == 8)
-                {
-                  col = 0;
-                  row++;
-                }
-                
-              }              
-            }
+                col = 0;
+                row++;
+              }
+              
+            }              
 
-            TextOut(10, 553, "Page: " + PABCSystem.PABCSystem.Concat((page + "") + "/", sprites1.Count / 40) + " Enter page or: \"remove [name]\" to delete picture, \"insert [name] [x1] [y1] [x2] [y2]\" to insert frame, \"find [name]\"");
+            TextOut(10, 553, "Page: " + PABCSystem.PABCSystem.Concat(page + "/", sprites1.Count / 40) + " Enter page or: \"remove [name]\" to delete picture, \"insert [name] [x1] [y1] [x2] [y2]\" to insert frame, \"find [name]\"");
             Redraw();
-            System.Array.Resize(ref sprite_sep1, 1);
-            sprite_sep1[0] = ' ';
-            string[] cmd=PABCSystem.PABCSystem.ReadString().Split(sprite_sep1);
-            if (isnumber1((cmd[0])))
+            string[] cmd=PABCSystem.PABCSystem.ReadString().Split(' ');
+            if (isnumber1(cmd[0]))
             {
               page = StrToInt(cmd[0]);
             }
@@ -1159,14 +1057,11 @@ namespace Program1
               {
                 // If no name matches, page is left past the last page.
                 page = sprites1.Count / 40 + 1;
+                for(int k=0; k<names.Length; k++)
+                if (names[k].IndexOf(cmd[1]) > -1)
                 {
-                  int _to=((System.Array)names).Length - 1;
-                  for(int k=0; k<=_to; k++)
-                  if (names[k].IndexOf(cmd[1]) > -1)
-                  {
-                    page = k / 40;
-                    break;
-                  }
+                  page = k / 40;
+                  break;
                 }
 
               }
@@ -1203,17 +1098,12 @@ namespace Program1
           {
             gen_sky1(WindowWidth(), WindowHeight(), RGB(0, 0, 30), RGB(0, 0, 70)).Draw(0, 0);
             string props="\n";
-            {
-              int _to=gobjs1[inspector_id1].props1.Count - 1;
-              for(int i=0; i<=_to; i++)
-              props += (gobjs1[inspector_id1].props1[i].Key) + " = " + gobjs1[inspector_id1].props1[i].Value + "\n";
-            }
+            for(int i=0; i<gobjs1[inspector_id1].props1.Count; i++)
+            props += gobjs1[inspector_id1].props1[i].Key + " = " + gobjs1[inspector_id1].props1[i].Value + "\n";
 
             TextOut(10, 10, PABCSystem.PABCSystem.Concat(PABCSystem.PABCSystem.Concat("Object Editor\n\nName: " + gobjs1[inspector_id1].name1 + "\nX pos: ", gobjs1[inspector_id1].x1) + "\nY pos: ", gobjs1[inspector_id1].y1) + "\nProps: " + props + "\nCommand list:\n   name [newname]  -  rename object\n   addprop [name] [value]  -  add new property\n   setprop [name] [value]  -  set property value\n   delprop [index]  -  delete property by index\n   delete  -  delete current object          totop  -  make it first in draw order\n   exit  -  close object editor        light  -  change lighting (day/night)\nGeneral commands:\n   delete_all_collisions\n   delete_all_objects\n   clear_background\n   clear_foreground\n\nObjects:\n   spritefg - sprite on foreground (image name from \"sprite\" property)\n   spritebg - sprite on background (image name from \"sprite\" property)\n   wp_p_00 - weapon spawner (weapon list in \"weapon\" property, for example \"machete,ak47\")\n   sp_p_00 - player spawner (no properties)      ctf_sp_1 - ctf spawner (no properties)\n   fp_b_1 - flag stations (in \"sprite\" property must be \"flagStationOrange\" or \"flagStationBlue\")     fp_1  -  flag spawner\n\nFull weapon list: m93ba, flame, m14, ak47, tavor, xm8, minigun, gasnade, fragnade, empnade, machete, riot, smaw, rg6,\nphasr, shotgun, m16, sawgun, tec9, mp5, uzi, proxynade, emp, healthpack, boosttank");
             Redraw();
-            System.Array.Resize(ref editor_sep1, 1);
-            editor_sep1[0] = ' ';
-            string[] cmd=PABCSystem.PABCSystem.ReadString().Split(editor_sep1);
+            string[] cmd=PABCSystem.PABCSystem.ReadString().Split(' ');
             if (cmd[0] == "exit" | cmd[0] == "")
             {
               inspector_id1 = -1;
@@ -1247,29 +1137,21 @@ namespace Program1
                 
                 if (cmd[0] == "clear_background")
                 {
+                  for(int f=0; f<map_height1; f++)
                   {
-                    int _to=map_height1 - 1;
-                    for(int f=0; f<=_to; f++)
-                    {
-                      int _to1=map_width1 - 1;
-                      for(int g=0; g<=_to1; g++)
-                      lay_bg1[f,g] = 0;
-                    }                    
-                  }
+                    for(int g=0; g<map_width1; g++)
+                    lay_bg1[f,g] = 0;
+                  }                    
 
                 }
                 else
                 if (cmd[0] == "clear_foreground")
                 {
+                  for(int f=0; f<map_height1; f++)
                   {
-                    int _to=map_height1 - 1;
-                    for(int f=0; f<=_to; f++)
-                    {
-                      int _to1=map_width1 - 1;
-                      for(int g=0; g<=_to1; g++)
-                      lay_fg1[f,g] = 0;
-                    }                    
-                  }
+                    for(int g=0; g<map_width1; g++)
+                    lay_fg1[f,g] = 0;
+                  }                    
 
                 }
                 else
@@ -1388,7 +1270,7 @@ namespace Program1
         {
           palette1.Draw(0, 0);
           SetBrushColor(ARGB(200, 0, 0, 0));
-          TextOut(533, 33, "Draw on " + (!(draw_in_bg1) ? "foreground" : "background") + "\n\n" + "X offset: " + off_x1 + "\n" + "Y offset: " + off_y1 + "\n" + "X size: " + (map_width1 * tile_size1) + "\n" + "Y size: " + (map_height1 * tile_size1) + "\n" + "tile size: " + tile_size1 + "\n" + "colliders: " + clsn1.Count + "\n" + "objects: " + gobjs1.Count);
+          TextOut(533, 33, "Draw on " + (!draw_in_bg1 ? "foreground" : "background") + "\n\n" + "X offset: " + off_x1 + "\n" + "Y offset: " + off_y1 + "\n" + "X size: " + (map_width1 * tile_size1) + "\n" + "Y size: " + (map_height1 * tile_size1) + "\n" + "tile size: " + tile_size1 + "\n" + "colliders: " + clsn1.Count + "\n" + "objects: " + gobjs1.Count);
           // The highlight cell comes from the 1-based id: 18 gives column 2, row 1.
           int e=(draw_idx1 - 1) % 15;
           int f=(draw_idx1 - 1) / 15;
@@ -1404,7 +1286,7 @@ namespace Program1
         {
           int e=FontSize();
           SetFontSize(128);
-          SetFontColor(ARGB((byte)PABCSystem.PABCSystem.Trunc((PABCSystem.PABCSystem.Min(1.0, popup_visib1)) * 255), 255, 0, 0));
+          SetFontColor(ARGB((byte)PABCSystem.PABCSystem.Trunc(PABCSystem.PABCSystem.Min(1.0, popup_visib1) * 255), 255, 0, 0));
           DrawTextCentered(450, 300, popup_text1);
           SetFontSize(e);
           // The popup fades from 1 to 0 over 50 frames; alpha is capped at 255.
@@ -1433,9 +1315,6 @@ namespace Program1
       
     }
     
-    public static char[] menu_sep1;
-    public static char[] sprite_sep1;
-    public static char[] editor_sep1;
     public static bool module_inited1;
     public static void init_globals1()
     {
@@ -1494,19 +1373,15 @@ namespace Program1
     /// </summary>
     public string tostring1(int a)
     {
-      string result="";
-      result = "<object id=\"" + a + "\" name=\"" + this.name1 + "\" x=\"" + PABCSystem.PABCSystem.Round(this.x1);
+      string result="<object id=\"" + a + "\" name=\"" + this.name1 + "\" x=\"" + PABCSystem.PABCSystem.Round(this.x1);
       result = result + "\" y=\"" + PABCSystem.PABCSystem.Round(this.y1) + "\">\n";
       if (this.props1.Count > 0)
       {
         result = result + "<properties>\n";
+        for(int b=0; b<this.props1.Count; b++)
         {
-          int _to=this.props1.Count - 1;
-          for(int b=0; b<=_to; b++)
-          {
-            result += "   <property name=\"" + this.props1[b].Key + "\" value=\"" + this.props1[b].Value + "\"/>\n";
-          }          
-        }
+          result += "   <property name=\"" + this.props1[b].Key + "\" value=\"" + this.props1[b].Value + "\"/>\n";
+        }          
 
         result += "</properties>\n";
       }
