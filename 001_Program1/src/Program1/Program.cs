@@ -80,11 +80,11 @@ namespace Program1
     }
     
     /// <summary>
-    /// True when a lies between b and c inclusive, whichever bound is larger.
+    /// True when value lies between bound1 and bound2 inclusive, whichever bound is larger.
     /// </summary>
-    public static bool inrange1(int a, int b, int c)
+    public static bool inrange1(int value, int bound1, int bound2)
     {
-      if (b < c) return a >= b & a <= c; else return a >= c & a <= b;
+      if (bound1 < bound2) return value >= bound1 & value <= bound2; else return value >= bound2 & value <= bound1;
     }
     
     /// <summary>
@@ -96,59 +96,59 @@ namespace Program1
     }
     
     /// <summary>
-    /// Returns the texts between each non-overlapping b...c pair, in order. The end marker is
+    /// Returns the texts between each non-overlapping start...end pair, in order. The end marker is
     /// searched for only after the start marker, and an unmatched start ends the scan. With no
     /// match the result is empty, so callers that index [0] need at least one match.
     /// </summary>
-    public static string[] betw1(string a, string b, string c)
+    public static string[] betw1(string text, string start, string end)
     {
-      List<string> d = new List<string>();
+      List<string> found = new List<string>();
       while (true)
       {
-        int e=a.IndexOf(b);
-        if (e == -1) break;
-        int f=a.IndexOf(c, e + b.Length);
-        if (f == -1) break;
-        d.Add(a.Substring(e + b.Length, f - e - b.Length));
-        a = a.Substring(f + c.Length);
+        int open=text.IndexOf(start);
+        if (open == -1) break;
+        int close=text.IndexOf(end, open + start.Length);
+        if (close == -1) break;
+        found.Add(text.Substring(open + start.Length, close - open - start.Length));
+        text = text.Substring(close + end.Length);
       }
 
-      return d.ToArray();
+      return found.ToArray();
     }
     
     /// <summary>
-    /// Replaces the text between each marker pair, in order, with the next entry of d, keeping the
-    /// markers. It stops when d runs out or a marker is missing, so any further pairs are left as
-    /// they are.
+    /// Replaces the text between each marker pair, in order, with the next entry of values, keeping
+    /// the markers. It stops when values runs out or a marker is missing, so any further pairs are
+    /// left as they are.
     /// </summary>
-    public static string rbetw1(string a, string b, string c, string[] d)
+    public static string rbetw1(string text, string start, string end, string[] values)
     {
-      int f=0;
-      int g=0;
-      while (g < a.Length & f < d.Length)
+      int n=0;
+      int pos=0;
+      while (pos < text.Length & n < values.Length)
       {
-        int h=a.IndexOf(b, g);
-        if (h == -1) break;
-        int i=a.IndexOf(c, h + b.Length);
-        if (i == -1) break;
-        a = a.Substring(0, h + b.Length) + d[f] + a.Substring(i);
+        int open=text.IndexOf(start, pos);
+        if (open == -1) break;
+        int close=text.IndexOf(end, open + start.Length);
+        if (close == -1) break;
+        text = text.Substring(0, open + start.Length) + values[n] + text.Substring(close);
         // The search goes on after the end marker, which has moved with the new text.
-        g = h + b.Length + d[f].Length + c.Length;
-        f++;
+        pos = open + start.Length + values[n].Length + end.Length;
+        n++;
       }
 
-      return a;
+      return text;
     }
     
-    public static Picture setsize1(Picture a, int w, int h)
+    public static Picture setsize1(Picture pic, int w, int h)
     {
       Picture result;
-      System.Drawing.Bitmap b=new System.Drawing.Bitmap(a.bmp, w, h);
+      System.Drawing.Bitmap scaled=new System.Drawing.Bitmap(pic.bmp, w, h);
       result = new Picture(w, h);
-      System.Drawing.Graphics c=System.Drawing.Graphics.FromImage(result.bmp);
-      c.DrawImage(b, 0, 0);
-      c.Dispose();
-      b.Dispose();
+      System.Drawing.Graphics graphics=System.Drawing.Graphics.FromImage(result.bmp);
+      graphics.DrawImage(scaled, 0, 0);
+      graphics.Dispose();
+      scaled.Dispose();
       return result;
     }
     
@@ -156,79 +156,79 @@ namespace Program1
     /// Strips spaces, tabs and newlines from both ends using 1-based indices. An all-blank string
     /// gives an empty one.
     /// </summary>
-    public static string trim1(string a)
+    public static string trim1(string s)
     {
-      int b=1;
-      int c=a.Length;
-      while (b <= a.Length && (a[b - 1] == ' ' | a[b - 1] == '\t' | a[b - 1] == '\n')) b++;
-      while (c > b && (a[c - 1] == ' ' | a[c - 1] == '\t' | a[c - 1] == '\n')) c--;
-      return a.Substring(b - 1, c - b + 1);
+      int first=1;
+      int last=s.Length;
+      while (first <= s.Length && (s[first - 1] == ' ' | s[first - 1] == '\t' | s[first - 1] == '\n')) first++;
+      while (last > first && (s[last - 1] == ' ' | s[last - 1] == '\t' | s[last - 1] == '\n')) last--;
+      return s.Substring(first - 1, last - first + 1);
     }
     
     /// <summary>
-    /// Vertical gradient: row a gets fr1 + (to1 - fr1) * a / y per channel, with integer division.
+    /// Vertical gradient: a row gets fr1 + (to1 - fr1) * row / y per channel, with integer division.
     /// With y = 600, row 300 is halfway.
     /// </summary>
     public static Picture gen_sky1(int x, int y, System.Drawing.Color fr1, System.Drawing.Color to1)
     {
       Picture result=new Picture(x, y);
-      for(int a=0; a<y; a++)
+      for(int row=0; row<y; row++)
       {
-        SetPenColor(RGB((byte)(fr1.R + (to1.R - fr1.R) * a / y), (byte)(fr1.G + (to1.G - fr1.G) * a / y), (byte)(fr1.B + (to1.B - fr1.B) * a / y)));
-        result.Line(0, a, x, a);
+        SetPenColor(RGB((byte)(fr1.R + (to1.R - fr1.R) * row / y), (byte)(fr1.G + (to1.G - fr1.G) * row / y), (byte)(fr1.B + (to1.B - fr1.B) * row / y)));
+        result.Line(0, row, x, row);
       }        
 
       return result;
     }
     
-    public static void fatalerror1(string a)
+    public static void fatalerror1(string message)
     {
       // The window is shrunk to 1 x 1 before the message box. Halt(1) ends the program, so callers
       // never continue past this call.
       SetWindowSize(1, 1);
-      MessageBox(0, a, "Error", 16);
+      MessageBox(0, message, "Error", 16);
       PABCSystem.PABCSystem.Halt(1);
     }
     
-    public static byte[,] decodelayout1(string a, int b)
+    public static byte[,] decodelayout1(string data, int width)
     {
       byte[,] result;
-      byte[] c=Convert.FromBase64CharArray(a.ToCharArray(), 0, a.Length);
-      System.IO.MemoryStream d=new System.IO.MemoryStream(c);
-      System.IO.MemoryStream e=new System.IO.MemoryStream();
-      System.IO.Compression.GZipStream f=new System.IO.Compression.GZipStream(d, System.IO.Compression.CompressionMode.Decompress);
-      byte[] g=new byte[4096];
-      int h;
+      byte[] bytes=Convert.FromBase64CharArray(data.ToCharArray(), 0, data.Length);
+      System.IO.MemoryStream packed=new System.IO.MemoryStream(bytes);
+      System.IO.MemoryStream unpacked=new System.IO.MemoryStream();
+      System.IO.Compression.GZipStream gzip=new System.IO.Compression.GZipStream(packed, System.IO.Compression.CompressionMode.Decompress);
+      byte[] buffer=new byte[4096];
+      int count;
       while (true)
       {
-        h = f.Read(g, 0, 4096);
-        if (h == 0) break;
-        e.Write(g, 0, h);
+        count = gzip.Read(buffer, 0, 4096);
+        if (count == 0) break;
+        unpacked.Write(buffer, 0, count);
       }
 
-      c = e.ToArray();
+      bytes = unpacked.ToArray();
       // Each tile entry is 4 bytes and only the first byte of each is kept, so tile ids must fit
-      // in a byte. Entries are row-major with b per row: with b = 100, entry 250 goes to row 2,
+      // in a byte. Entries are row-major with width per row: with width = 100, entry 250 goes to row 2,
       // column 50. The row count comes from the data length.
-      result = new byte[c.Length / 4 / b,b];
-      for(int i=0; i<c.Length / 4; i++)
-      result[i / b,i % b] = c[i * 4];
+      result = new byte[bytes.Length / 4 / width,width];
+      for(int i=0; i<bytes.Length / 4; i++)
+      result[i / width,i % width] = bytes[i * 4];
 
       return result;
     }
     
-    public static Picture[] explode1(Picture a, int b)
+    public static Picture[] explode1(Picture pic, int size)
     {
-      Picture[] result=new Picture[a.Width / b * (a.Height / b)];
-      for(int c=0; c<a.Height / b; c++)
+      Picture[] result=new Picture[pic.Width / size * (pic.Height / size)];
+      for(int row=0; row<pic.Height / size; row++)
       {
-        for(int d=0; d<a.Width / b; d++)
+        for(int col=0; col<pic.Width / size; col++)
         {
-          Picture e=new Picture(b, b);
-          // Tiles are read with a 2 px gap between neighbours. With b = 32, column 1 starts at x
-          // = 34 and row 2 at y = 68. Tiles per row are counted as Width / b.
-          e.CopyRect(new System.Drawing.Rectangle(0, 0, b, b), a, new System.Drawing.Rectangle(d * 2 + d * b, c * 2 + c * b, b, b));
-          result[d + c * (a.Width / b)] = e;
+          Picture tile=new Picture(size, size);
+          // Tiles are read with a 2 px gap between neighbours. With size = 32, column 1 starts at
+          // x = 34 and row 2 at y = 68. Tiles per row are counted as Width / size.
+          tile.CopyRect(new System.Drawing.Rectangle(0, 0, size, size), pic, new System.Drawing.Rectangle(col * 2 + col * size, row * 2 + row * size, size, size));
+          result[col + row * (pic.Width / size)] = tile;
         }          
       }        
 
@@ -274,48 +274,48 @@ namespace Program1
       keys1[k] = false;
     }
     
-    public static void draw_layout1(byte[,] a)
+    public static void draw_layout1(byte[,] layer)
     {
       // Screen = world - offset + (450, 300), so (off_x1, off_y1) is the world point at the window
       // centre. Only rows and columns overlapping the 900 x 600 window plus one tile are visited,
       // clamped to the map.
-      int b=PABCSystem.PABCSystem.Max(0, off_x1 - 450 - tile_size1);
-      int c=PABCSystem.PABCSystem.Max(0, off_y1 - 300 - tile_size1);
-      int d=PABCSystem.PABCSystem.Min(map_width1 * tile_size1 - tile_size1, b + 900 + tile_size1);
-      int e=PABCSystem.PABCSystem.Min(map_height1 * tile_size1 - tile_size1, c + 900 + tile_size1);
-      for(int f=c / tile_size1; f<=e / tile_size1; f++)
+      int left=PABCSystem.PABCSystem.Max(0, off_x1 - 450 - tile_size1);
+      int top=PABCSystem.PABCSystem.Max(0, off_y1 - 300 - tile_size1);
+      int right=PABCSystem.PABCSystem.Min(map_width1 * tile_size1 - tile_size1, left + 900 + tile_size1);
+      int bottom=PABCSystem.PABCSystem.Min(map_height1 * tile_size1 - tile_size1, top + 900 + tile_size1);
+      for(int row=top / tile_size1; row<=bottom / tile_size1; row++)
       {
-        for(int g=b / tile_size1; g<=d / tile_size1; g++)
+        for(int col=left / tile_size1; col<=right / tile_size1; col++)
         {
           // 0 means no tile; tile id n is drawn from tls1[n - 1].
-          int h=a[f,g] - 1;
-          if (h < 0) continue; else tls1[h].Draw(g * tile_size1 - off_x1 + 450, f * tile_size1 - off_y1 + 300);
+          int tile=layer[row,col] - 1;
+          if (tile < 0) continue; else tls1[tile].Draw(col * tile_size1 - off_x1 + 450, row * tile_size1 - off_y1 + 300);
         }
 
       }
 
     }
     
-    public static List<Point[]> getcolls1(string a)
+    public static List<Point[]> getcolls1(string text)
     {
       List<Point[]> result=new List<Point[]>();
-      string[] b=betw1(a, "<object", "/object>");
-      for(int c=0; c<b.Length; c++)
+      string[] objects=betw1(text, "<object", "/object>");
+      for(int i=0; i<objects.Length; i++)
       {
-        string d=b[c];
+        string obj=objects[i];
         // Polygon points are relative to the object's x and y and are turned into absolute,
         // rounded points. Each object needs x, y and points attributes.
-        double e=StrToFloat(betw1(d, "x=\"", "\"")[0]);
-        double f=StrToFloat(betw1(d, "y=\"", "\"")[0]);
-        string g=betw1(d, "points=\"", "\"")[0];
-        string[] h=g.Split(' ');
-        Point[] i=new Point[h.Length];
-        for(int j=0; j<h.Length; j++)
+        double x=StrToFloat(betw1(obj, "x=\"", "\"")[0]);
+        double y=StrToFloat(betw1(obj, "y=\"", "\"")[0]);
+        string points=betw1(obj, "points=\"", "\"")[0];
+        string[] pairs=points.Split(' ');
+        Point[] poly=new Point[pairs.Length];
+        for(int j=0; j<pairs.Length; j++)
         {
-          i[j] = new Point(PABCSystem.PABCSystem.Round(StrToFloat(h[j].Split(',')[0]) + e), PABCSystem.PABCSystem.Round(StrToFloat(h[j].Split(',')[1]) + f));
+          poly[j] = new Point(PABCSystem.PABCSystem.Round(StrToFloat(pairs[j].Split(',')[0]) + x), PABCSystem.PABCSystem.Round(StrToFloat(pairs[j].Split(',')[1]) + y));
         }            
 
-        result.Add(i);
+        result.Add(poly);
       }        
 
       return result;
@@ -329,72 +329,72 @@ namespace Program1
       // down1 changes the colliders and objects on the window's thread, so both sides lock the
       // list while they use it.
       lock (clsn1)
-      foreach (Point[] a in clsn1)
+      foreach (Point[] poly in clsn1)
       {
-        Point[] b=new Point[a.Length];
-        for(int c=0; c<a.Length; c++)
-        b[c] = new Point(a[c].X - off_x1 + 450, a[c].Y - off_y1 + 300);
+        Point[] screen=new Point[poly.Length];
+        for(int i=0; i<poly.Length; i++)
+        screen[i] = new Point(poly[i].X - off_x1 + 450, poly[i].Y - off_y1 + 300);
 
         // A collider with a single point is drawn as a small circle.
-        if (b.Length > 1) Polygon(b); else GraphABC.GraphABC.DrawCircle(b[0].X, b[0].Y, 3);
+        if (screen.Length > 1) Polygon(screen); else GraphABC.GraphABC.DrawCircle(screen[0].X, screen[0].Y, 3);
       }
 
     }
     
     /// <summary>
-    /// The search resumes after the inserted text, so a c that contains b does not loop.
+    /// The search resumes after the inserted text, so a new_text that contains old_text does not loop.
     /// </summary>
-    public static string replaceall1(string a, string b, string c)
+    public static string replaceall1(string text, string old_text, string new_text)
     {
-      int d=0;
+      int pos=0;
       while (true)
       {
-        int e=a.IndexOf(b, d);
-        if (e == -1) break;
-        a = a.Substring(0, e) + c + a.Substring(e + b.Length);
-        d = e + c.Length;
+        int found=text.IndexOf(old_text, pos);
+        if (found == -1) break;
+        text = text.Substring(0, found) + new_text + text.Substring(found + old_text.Length);
+        pos = found + new_text.Length;
       }
 
-      return a;
+      return text;
     }
     
-    public static List<gobj1> read_objects1(string a)
+    public static List<gobj1> read_objects1(string text)
     {
       List<gobj1> result;
       // Objects without properties end in "/>". Those chunks get "</object>" appended, and
       // "</object>/>" is then collapsed. This way both forms end in "/object>" for the second
       // split.
-      string[] b=betw1(a, "<object", "/>");
-      for(int c=0; c<b.Length; c++)
-      if (!b[c].Contains("<properties")) b[c]+="</object>";
+      string[] chunks=betw1(text, "<object", "/>");
+      for(int i=0; i<chunks.Length; i++)
+      if (!chunks[i].Contains("<properties")) chunks[i]+="</object>";
 
-      a = rbetw1(a, "<object", "/>", b);
-      a = replaceall1(a, "</object>/>", "</object>");
+      text = rbetw1(text, "<object", "/>", chunks);
+      text = replaceall1(text, "</object>/>", "</object>");
       result = new List<gobj1>();
-      string[] d=betw1(a, "<object", "/object>");
-      foreach (string e in d)
+      string[] objects=betw1(text, "<object", "/object>");
+      foreach (string chunk in objects)
       {
         // The first name= in a chunk belongs to the object itself, because property names come
         // after it.
-        gobj1 f=new gobj1(betw1(e, "name=\"", "\"")[0], StrToFloat(betw1(e, "x=\"", "\"")[0]), StrToFloat(betw1(e, "y=\"", "\"")[0]));
-        foreach (string g in betw1(e, "<property", "/>"))
+        gobj1 obj=new gobj1(betw1(chunk, "name=\"", "\"")[0], StrToFloat(betw1(chunk, "x=\"", "\"")[0]), StrToFloat(betw1(chunk, "y=\"", "\"")[0]));
+        foreach (string prop in betw1(chunk, "<property", "/>"))
         {
-          f.props1.Add(new KeyValuePair<string, string>(betw1(g, "name=\"", "\"")[0], betw1(g, "value=\"", "\"")[0]));
+          obj.props1.Add(new KeyValuePair<string, string>(betw1(prop, "name=\"", "\"")[0], betw1(prop, "value=\"", "\"")[0]));
         }
 
-        result.Add(f);
+        result.Add(obj);
       }
 
       return result;
     }
     
     /// <summary>
-    /// Index of the first pair whose key is b, or -1.
+    /// Index of the first pair with the given key, or -1.
     /// </summary>
-    public static int pairinlist1(List<KeyValuePair<string, string>> a, string b)
+    public static int pairinlist1(List<KeyValuePair<string, string>> list, string key)
     {
-      for(int c=0; c<a.Count; c++)
-      if (a[c].Key == b) return c;
+      for(int i=0; i<list.Count; i++)
+      if (list[i].Key == key) return i;
 
       return -1;
     }
@@ -406,39 +406,39 @@ namespace Program1
       SetPenWidth(2);
       SetPenColor(System.Drawing.Color.Red);
       lock (gobjs1)
-      foreach (gobj1 a in gobjs1)
+      foreach (gobj1 obj in gobjs1)
       {
-        int b=PABCSystem.PABCSystem.Round(a.x1 - off_x1 + 450);
-        int c=PABCSystem.PABCSystem.Round(a.y1 - off_y1 + 300);
+        int sx=PABCSystem.PABCSystem.Round(obj.x1 - off_x1 + 450);
+        int sy=PABCSystem.PABCSystem.Round(obj.y1 - off_y1 + 300);
         // Objects more than 50 px outside the window are skipped.
-        if (!inrange1(b, -50, 950) | !inrange1(c, -50, 650)) continue;
-        int d=TextWidth(a.name1);
-        int e=TextHeight(a.name1);
+        if (!inrange1(sx, -50, 950) | !inrange1(sy, -50, 650)) continue;
+        int w=TextWidth(obj.name1);
+        int h=TextHeight(obj.name1);
         // A sprite property that names a loaded frame is drawn centred on the object.
-        int f=pairinlist1(a.props1, "sprite");
-        if (f > -1 && sprites1.ContainsKey(a.props1[f].Value))
+        int sprite=pairinlist1(obj.props1, "sprite");
+        if (sprite > -1 && sprites1.ContainsKey(obj.props1[sprite].Value))
         {
-          Picture g=sprites1[a.props1[f].Value];
-          g.Draw(b - g.Width / 2, c - g.Height / 2);
+          Picture pic=sprites1[obj.props1[sprite].Value];
+          pic.Draw(sx - pic.Width / 2, sy - pic.Height / 2);
         }
         
-        Rectangle(b - d / 2 - 5, c - e / 2 - 5, b + d / 2 + 5, c + e / 2 + 5);
-        DrawTextCentered(b, c, a.name1);
+        Rectangle(sx - w / 2 - 5, sy - h / 2 - 5, sx + w / 2 + 5, sy + h / 2 + 5);
+        DrawTextCentered(sx, sy, obj.name1);
       }
 
     }
     
-    public static void draw_grid1(int a)
+    public static void draw_grid1(int cell)
     {
       SetPenColor(System.Drawing.Color.Gray);
       SetPenWidth(1);
       // Lines are shifted by the offset modulo the cell size, so they stay on tile edges while
       // the camera moves.
-      for(int b=0; b<=WindowWidth() / a; b++)
-      Line(b * a - (off_x1 - 450) % a, 0, b * a - (off_x1 - 450) % a, WindowHeight());
+      for(int i=0; i<=WindowWidth() / cell; i++)
+      Line(i * cell - (off_x1 - 450) % cell, 0, i * cell - (off_x1 - 450) % cell, WindowHeight());
 
-      for(int c=0; c<=WindowHeight() / a; c++)
-      Line(0, c * a - (off_y1 - 300) % a, WindowWidth(), c * a - (off_y1 - 300) % a);
+      for(int j=0; j<=WindowHeight() / cell; j++)
+      Line(0, j * cell - (off_y1 - 300) % cell, WindowWidth(), j * cell - (off_y1 - 300) % cell);
 
     }
     
@@ -451,10 +451,10 @@ namespace Program1
       // The whole tile texture is scaled to 495 px and split into a 15 x 15 grid of 33 px cells.
       // down1 and the palette highlight rely on these sizes.
       result.CopyRect(new System.Drawing.Rectangle(0, 0, 495, 495), setsize1(tiles1, 495, 495), new System.Drawing.Rectangle(0, 0, 495, 495));
-      for(int a=0; a<=14; a++)
+      for(int row=0; row<=14; row++)
       {
-        for(int b=0; b<=14; b++)
-        result.Rectangle(b * 33, a * 33, b * 33 + 33, a * 33 + 33);
+        for(int col=0; col<=14; col++)
+        result.Rectangle(col * 33, row * 33, col * 33 + 33, row * 33 + 33);
       }        
 
       return result;
@@ -475,63 +475,63 @@ namespace Program1
       return new KeyValuePair<int, int>(-1, -1);
     }
     
-    public static int object_idx1(Point a)
+    public static int object_idx1(Point p)
     {
-      for(int b=0; b<gobjs1.Count; b++)
+      for(int i=0; i<gobjs1.Count; i++)
       {
-        gobj1 c=gobjs1[b];
+        gobj1 obj=gobjs1[i];
         // The hit box assumes 9 px per character and 18 px of height, plus the 5 px margin used
         // by draw_objs1. It works in world coordinates.
-        int d=c.name1.Length * 9;
-        int e=18;
-        if (inrange1(a.X, PABCSystem.PABCSystem.Round(c.x1) - d / 2 - 5, PABCSystem.PABCSystem.Round(c.x1) + d / 2 + 5) & inrange1(a.Y, PABCSystem.PABCSystem.Round(c.y1) - e / 2 - 5, PABCSystem.PABCSystem.Round(c.y1) + e / 2 + 5)) return b;
+        int w=obj.name1.Length * 9;
+        int h=18;
+        if (inrange1(p.X, PABCSystem.PABCSystem.Round(obj.x1) - w / 2 - 5, PABCSystem.PABCSystem.Round(obj.x1) + w / 2 + 5) & inrange1(p.Y, PABCSystem.PABCSystem.Round(obj.y1) - h / 2 - 5, PABCSystem.PABCSystem.Round(obj.y1) + h / 2 + 5)) return i;
       }        
 
       return -1;
     }
     
-    public static void down1(int x, int y, int b)
+    public static void down1(int x, int y, int button)
     {
       // Modes are checked in the order inspector, collision, palette; only the first active one
       // handles the click.
       if (inspector_mode1)
       {
-        int a=object_idx1(new Point(x + off_x1 - 450, y + off_y1 - 300));
+        int hit=object_idx1(new Point(x + off_x1 - 450, y + off_y1 - 300));
         // A click on empty space adds an object named Empty there. A click on an object sets
         // inspector_id1, which the main loop turns into the object editor.
-        if (a == -1) lock (gobjs1) gobjs1.Add(new gobj1("Empty", x + off_x1 - 450, y + off_y1 - 300)); else inspector_id1 = a;
+        if (hit == -1) lock (gobjs1) gobjs1.Add(new gobj1("Empty", x + off_x1 - 450, y + off_y1 - 300)); else inspector_id1 = hit;
         need_redraw1 = true;
       }
       else
       if (collision_mode1)
       {
-        KeyValuePair<int, int> c=point_idx1(new Point(x + off_x1 - 450, y + off_y1 - 300));
+        KeyValuePair<int, int> point=point_idx1(new Point(x + off_x1 - 450, y + off_y1 - 300));
         lock (clsn1)
-        if (b == 1)
+        if (button == 1)
         {
-          if (c.Key == -1)
+          if (point.Key == -1)
           {
             // Adding a point needs at least one collider to exist; a right click on empty space
             // creates one.
-            List<Point> d=clsn1[clsn1.Count - 1].ToList<Point>();
-            d.Add(new Point(x + off_x1 - 450, y + off_y1 - 300));
-            clsn1[clsn1.Count - 1] = d.ToArray();
+            List<Point> points=clsn1[clsn1.Count - 1].ToList<Point>();
+            points.Add(new Point(x + off_x1 - 450, y + off_y1 - 300));
+            clsn1[clsn1.Count - 1] = points.ToArray();
           }
           else
           {
-            List<Point> e=clsn1[c.Key].ToList<Point>();
-            e.RemoveAt(c.Value);
+            List<Point> points=clsn1[point.Key].ToList<Point>();
+            points.RemoveAt(point.Value);
             // A collider left with no points is removed.
-            if (e.Count == 0) clsn1.RemoveAt(c.Key); else clsn1[c.Key] = e.ToArray();
+            if (points.Count == 0) clsn1.RemoveAt(point.Key); else clsn1[point.Key] = points.ToArray();
           }
           
         }
         else
-        if (b == 2)
-        if (c.Key == -1)
+        if (button == 2)
+        if (point.Key == -1)
         clsn1.Add(new Point[]{new Point(x + off_x1 - 450, y + off_y1 - 300)}); else
         {
-          clsn1.RemoveAt(c.Key);
+          clsn1.RemoveAt(point.Key);
         }
         
         need_redraw1 = true;
@@ -546,7 +546,7 @@ namespace Program1
         need_redraw1 = true;
       }
       else
-      if (showpalette1 & b == 1 & onmap1(x, y))
+      if (showpalette1 & button == 1 & onmap1(x, y))
       {
         // A click outside the open palette picks the tile under the cursor from the current layer,
         // where the cursor is on the map.
@@ -555,23 +555,23 @@ namespace Program1
       }
     }
     
-    public static void move1(int x, int y, int b)
+    public static void move1(int x, int y, int button)
     {
       // keys1[16] is Shift. While it is held, the object under the cursor is moved to the cursor.
       if (keys1[16] & inspector_mode1)
       {
-        int a=object_idx1(new Point(x + off_x1 - 450, y + off_y1 - 300));
-        if (a > -1)
+        int hit=object_idx1(new Point(x + off_x1 - 450, y + off_y1 - 300));
+        if (hit > -1)
         {
-          gobjs1[a].x1 = x + off_x1 - 450;
-          gobjs1[a].y1 = y + off_y1 - 300;
+          gobjs1[hit].x1 = x + off_x1 - 450;
+          gobjs1[hit].y1 = y + off_y1 - 300;
           need_redraw1 = true;
         }
         
       }
       else
       {
-        if (b != 1 | inspector_mode1) return;
+        if (button != 1 | inspector_mode1) return;
         // Holding the left button paints draw_idx1 into the cell under the cursor: row = world y /
         // tile size, column = world x / tile size. Outside the map nothing is painted.
         if (!onmap1(x, y)) return;
@@ -580,44 +580,44 @@ namespace Program1
       }
     }
     
-    public static byte[,] resize_matrix1(byte[,] a, int w, int h, int m)
+    public static byte[,] resize_matrix1(byte[,] layer, int w, int h, int mode)
     {
       byte[,] result;
-      int b=a.GetUpperBound(1) + 1;
-      int c=a.GetUpperBound(0) + 1;
-      // m has two digits: the tens align X and the units align Y, where 1 = start, 2 = centre and
-      // 3 = end. Example: old width 10, new width 20 and tens digit 2 give d = 5, so old column 0
-      // lands in column 5.
-      int d=m / 10;
-      int e=m % 10;
-      switch (d)
+      int old_width=layer.GetUpperBound(1) + 1;
+      int old_height=layer.GetUpperBound(0) + 1;
+      // mode has two digits: the tens align X and the units align Y, where 1 = start, 2 = centre
+      // and 3 = end. Example: old width 10, new width 20 and tens digit 2 give dx = 5, so old
+      // column 0 lands in column 5.
+      int dx=mode / 10;
+      int dy=mode % 10;
+      switch (dx)
       {
         case 1: 
-          d = 0;
+          dx = 0;
           
           break;
         case 2: 
-          d = w / 2 - b / 2;
+          dx = w / 2 - old_width / 2;
           
           break;
         case 3: 
-          d = w - b;
+          dx = w - old_width;
           
           break;
       }
       
-      switch (e)
+      switch (dy)
       {
         case 1: 
-          e = 0;
+          dy = 0;
           
           break;
         case 2: 
-          e = h / 2 - c / 2;
+          dy = h / 2 - old_height / 2;
           
           break;
         case 3: 
-          e = h - c;
+          dy = h - old_height;
           
           break;
       }
@@ -625,30 +625,30 @@ namespace Program1
       result = new byte[h,w];
       // Cells whose new position falls outside h x w are dropped. New cells not covered by the
       // old matrix stay 0, which means empty.
-      for(int f=0; f<c; f++)
+      for(int row=0; row<old_height; row++)
       {
-        for(int g=0; g<b; g++)
-        if (inrange1(f + e, 0, h - 1) & inrange1(g + d, 0, w - 1)) result[f + e,g + d] = a[f,g];
+        for(int col=0; col<old_width; col++)
+        if (inrange1(row + dy, 0, h - 1) & inrange1(col + dx, 0, w - 1)) result[row + dy,col + dx] = layer[row,col];
       }        
 
       // resize_matrix1 runs once per layer, so each call moves colliders and objects by half the
       // cell shift. With a shift of 5 cells and 32 px tiles that is 80 px per call, 160 px after
       // both layers. tile_size1 / 2 is integer division.
-      d *= tile_size1 / 2;
-      e *= tile_size1 / 2;
+      dx *= tile_size1 / 2;
+      dy *= tile_size1 / 2;
       lock (clsn1)
       foreach (Point[] pts in clsn1)
       {
         for(int i=0; i<pts.Length; i++)
-        pts[i] = new Point(pts[i].X + d, pts[i].Y + e);
+        pts[i] = new Point(pts[i].X + dx, pts[i].Y + dy);
 
       }
 
       lock (gobjs1)
       foreach (gobj1 obj in gobjs1)
       {
-        obj.x1 = obj.x1 + d;
-        obj.y1 = obj.y1 + e;
+        obj.x1 = obj.x1 + dx;
+        obj.y1 = obj.y1 + dy;
       }
 
       return result;
@@ -705,10 +705,10 @@ namespace Program1
       return RGB((byte)(255 - b / e), (byte)(255 - c / e), (byte)(255 - d / e));
     }
     
-    public static Point propresize1(Point a, Point b)
+    public static Point propresize1(Point box, Point size)
     {
-      // Fits the proportions of b into box a: a = (100,100) and b = (200,50) give (100,25).
-      if ((double)b.X / (double)a.X > (double)b.Y / (double)a.Y) return new Point(a.X, PABCSystem.PABCSystem.Round((double)b.Y / (double)b.X * a.X)); else return new Point(PABCSystem.PABCSystem.Round((double)b.X / (double)b.Y * a.Y), a.Y);
+      // Fits the proportions of size into box: box (100,100) and size (200,50) give (100,25).
+      if ((double)size.X / (double)box.X > (double)size.Y / (double)box.Y) return new Point(box.X, PABCSystem.PABCSystem.Round((double)size.Y / (double)size.X * box.X)); else return new Point(PABCSystem.PABCSystem.Round((double)size.X / (double)size.Y * box.Y), box.Y);
     }
     
     public static void textout1(int x, int y, int r, string s)
@@ -1359,28 +1359,28 @@ namespace Program1
     
     public List<KeyValuePair<string, string>> props1;
     
-    public gobj1(string a, double b, double c)
+    public gobj1(string name, double x, double y)
     {
-      this.name1 = a;
-      this.x1 = b;
-      this.y1 = c;
+      this.name1 = name;
+      this.x1 = x;
+      this.y1 = y;
       this.props1 = new List<KeyValuePair<string, string>>();
     }
     
     /// <summary>
-    /// TMX object text with id a and rounded coordinates. The properties block is written only when
-    /// there are properties. read_objects1 parses this form back.
+    /// TMX object text with the given id and rounded coordinates. The properties block is written
+    /// only when there are properties. read_objects1 parses this form back.
     /// </summary>
-    public string tostring1(int a)
+    public string tostring1(int id)
     {
-      string result="<object id=\"" + a + "\" name=\"" + this.name1 + "\" x=\"" + PABCSystem.PABCSystem.Round(this.x1);
+      string result="<object id=\"" + id + "\" name=\"" + this.name1 + "\" x=\"" + PABCSystem.PABCSystem.Round(this.x1);
       result = result + "\" y=\"" + PABCSystem.PABCSystem.Round(this.y1) + "\">\n";
       if (this.props1.Count > 0)
       {
         result = result + "<properties>\n";
-        for(int b=0; b<this.props1.Count; b++)
+        for(int i=0; i<this.props1.Count; i++)
         {
-          result += "   <property name=\"" + this.props1[b].Key + "\" value=\"" + this.props1[b].Value + "\"/>\n";
+          result += "   <property name=\"" + this.props1[i].Key + "\" value=\"" + this.props1[i].Value + "\"/>\n";
         }          
 
         result += "</properties>\n";
