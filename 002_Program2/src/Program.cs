@@ -24,7 +24,7 @@ namespace Program2
 		}
 		public static void Run()
 		{
-			PABCSystem.PABCSystem.Writeln((object)"Введите путь к файлу. Например: Castles.bmp.");
+			PABCSystem.PABCSystem.Writeln("Введите путь к файлу. Например: Castles.bmp.");
 			PABCSystem.PABCSystem.Read(ref filePath);
 			PABCSystem.PABCSystem.Readln();
 			PABCSystem.PABCSystem.Assign(pathFile, "p.txt");
@@ -42,8 +42,8 @@ namespace Program2
 			{
 				initialized = true;
 				PABCSystem.PABCSystem.IsConsoleApplication = true;
-				PABCSystem.PABCSystem.__CONFIG__.Add("locale", (object)"ru");
-				PABCSystem.PABCSystem.__CONFIG__.Add("full_locale", (object)"ru-RU");
+				PABCSystem.PABCSystem.__CONFIG__.Add("locale", "ru");
+				PABCSystem.PABCSystem.__CONFIG__.Add("full_locale", "ru-RU");
 				PABCSystem_implementation______.PABCSystem_implementation______.__InitModule__();
 				PABCExtensions_implementation______.PABCExtensions_implementation______.__InitModule__();
 			}
