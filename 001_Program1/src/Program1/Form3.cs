@@ -186,8 +186,7 @@ namespace Program1
     }
     private void resultsnrbut_Click(object sender, System.EventArgs e)
     {
-      Button sndr = new Button();
-      sndr = sender as Button;
+      Button sndr = sender as Button;
 
       int     i;
       int     startLineNumber;
