@@ -7,7 +7,7 @@ namespace qq
         public unsafe TNode* next;
         public unsafe TNode* prev;
 
-        public void e()
+        public void Init()
         {
         }
 
@@ -17,10 +17,10 @@ namespace qq
 
         public TNode()
         {
-            e();
+            Init();
         }
 
-        //Операция сравнения """"по равенству""""
+        //Операция сравнения по равенству
         public static unsafe bool operator ==(TNode a, TNode b)
         {
             if (!(a.data == b.data)) return false;
