@@ -43,8 +43,7 @@ Public Class Form1
             TextBox7.ReadOnly = True
             TextBox8.Visible = True
 
-            ' The limit here is the literal 5, the same value attemptsMax shows in the messages.
-            If attempts < 5 Then
+            If attempts < attemptsMax Then
                 Button1.Visible = True
                 Button1.Text = "Next Program"
             End If
@@ -289,7 +288,7 @@ Public Class Form1
             End Select
 
             ' The final score is listed once this last attempt is graded, so it counts.
-            If attempts >= 5 Then
+            If attempts >= attemptsMax Then
                 display_fnl_score()
             End If
         End If
@@ -558,7 +557,7 @@ Public Class Form1
                         TextBox8.Visible = True
                         TextBox8.Text = attempts & " out of " & attemptsMax & " attempts over. "
 
-                        If attempts < 5 Then
+                        If attempts < attemptsMax Then
                             Button1.Visible = True
                             Button1.Text = "Next Program"
                         Else
@@ -592,7 +591,7 @@ Public Class Form1
                         TextBox8.Visible = True
                         TextBox8.Text = attempts & " out of " & attemptsMax & " attempts over."
 
-                        If attempts < 5 Then
+                        If attempts < attemptsMax Then
                             Button1.Visible = True
                             Button1.Text = "Next Program"
                         Else
@@ -626,7 +625,7 @@ Public Class Form1
                         TextBox8.Visible = True
                         TextBox8.Text = attempts & " out of " & attemptsMax & " attempts over."
 
-                        If attempts < 5 Then
+                        If attempts < attemptsMax Then
                             Button1.Visible = True
                             Button1.Text = "Next Program"
                         Else
@@ -660,7 +659,7 @@ Public Class Form1
                         TextBox8.Visible = True
                         TextBox8.Text = attempts & " out of " & attemptsMax & " attempts over."
 
-                        If attempts < 5 Then
+                        If attempts < attemptsMax Then
                             Button1.Visible = True
                             Button1.Text = "Next Program"
                         Else
@@ -694,7 +693,7 @@ Public Class Form1
                         TextBox8.Visible = True
                         TextBox8.Text = attempts & " out of " & attemptsMax & " attempts over."
 
-                        If attempts < 5 Then
+                        If attempts < attemptsMax Then
                             Button1.Visible = True
                             Button1.Text = "Next Program"
                         Else
@@ -728,7 +727,7 @@ Public Class Form1
                         TextBox8.Visible = True
                         TextBox8.Text = attempts & " out of " & attemptsMax & " attempts over."
 
-                        If attempts < 5 Then
+                        If attempts < attemptsMax Then
                             Button1.Visible = True
                             Button1.Text = "Next Program"
                         Else
@@ -762,7 +761,7 @@ Public Class Form1
                         TextBox8.Visible = True
                         TextBox8.Text = attempts & " out of " & attemptsMax & " attempts over."
 
-                        If attempts < 5 Then
+                        If attempts < attemptsMax Then
                             Button1.Visible = True
                             Button1.Text = "Next Program"
                         Else
@@ -882,7 +881,7 @@ Public Class Form1
             score = score - 1
             attempts = attempts + 1
 
-            If attempts < 5 Then
+            If attempts < attemptsMax Then
                 Button1.Visible = True
                 Button1.Text = "Next Program"
             Else
