@@ -208,8 +208,8 @@ namespace Program1
 
       bytes = unpacked.ToArray();
       // Each tile entry is 4 bytes and only the first byte of each is kept, so tile ids must fit
-      // in a byte. Entries are row-major with width per row: with width = 100, entry 250 goes to row 2,
-      // column 50. The row count comes from the data length.
+      // in a byte. Entries are row-major with width per row: with width = 100, entry 250 goes to
+      // row 2, column 50. The row count comes from the data length.
       result = new byte[bytes.Length / 4 / width,width];
       for(int i=0; i<bytes.Length / 4; i++)
       result[i / width,i % width] = bytes[i * 4];
@@ -342,7 +342,8 @@ namespace Program1
     }
     
     /// <summary>
-    /// The search resumes after the inserted text, so a new_text that contains old_text does not loop.
+    /// The search resumes after the inserted text, so a new_text that contains old_text does not
+    /// loop.
     /// </summary>
     public static string replaceall1(string text, string old_text, string new_text)
     {
